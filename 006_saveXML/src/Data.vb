@@ -61,7 +61,7 @@ Public Class Data
                                             ByVal periodo As Integer, _
                                             ByVal ayo_operacion As Integer, _
                                       ByVal serial As Integer, _
-                                       ByRef fileXML As Byte) As Hashtable()
+                                       ByRef fileXML As Byte()) As Hashtable()
             Dim sql As String = Nothing
             Dim result As Hashtable() = Nothing
 

@@ -113,7 +113,7 @@ Partial Public Class Form1
                 Dim NumDigito As String
 
 
-                Dim fileName As String = archivo.Replace(_Path + "CFDIS\", "")
+                Dim fileName As String = Path.GetFileName(archivo.Replace(_Path + "CFDIS\", ""))
                 fileName = fileName.Replace(".XML", "")
                 Dim longitud As Integer = fileName.Length
                 terminoSerial = False

@@ -98,7 +98,7 @@ Public Class cIniArray
         Dim sReturn(0) As String
         Dim lSize As Integer
         'initialize my fixed size buffer.
-        sBuffer = New String(Chr$(0), 32767)
+        sBuffer = New String(Chr(0), 32767)
         'Get all of the keys and values in this Section.
         lSize = GetPrivateProfileSection(sSection, sBuffer, sBuffer.Length, sFileName)
         ' A missing section or file leaves a one-element array whose element is Nothing, not an
@@ -122,7 +122,7 @@ Public Class cIniArray
         Dim sReturn(0) As String
         Dim lSize As Integer
         'initialize my fixed size buffer.
-        sBuffer = New String(Chr$(0), 32767)
+        sBuffer = New String(Chr(0), 32767)
         'Get all of the section names.
         lSize = GetPrivateProfileSectionNames(sBuffer, sBuffer.Length, sFileName)
         If lSize > 0 Then 'We have something in our section.
