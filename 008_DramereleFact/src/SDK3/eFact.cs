@@ -16,6 +16,8 @@ using System.Xml.XPath;
 using System.Xml.Xsl;
 using System.Drawing.Text;
 using PAC = Dramerel.eFact.SDK.PAC;
+using CancelcionServiceResponse = Dramerel.eFact.SDK4.CancelcionServiceResponse;
+using ConsultaServiceResponse = Dramerel.eFact.SDK4.ConsultaServiceResponse;
 
 namespace Dramerel.eFact.SDK3
 {
@@ -803,11 +805,13 @@ namespace Dramerel.eFact.SDK3
             var fontPath = Path.Combine(Path.GetDirectoryName(Path
                     .GetDirectoryName(Path.GetDirectoryName(Directory.GetCurrentDirectory()))),
                 "Dramerel.eFact.SDK\\Resources\\Code39.ttf");
+            if (!File.Exists(fontPath)) fontPath = Path.Combine(Path.GetDirectoryName(new Uri(typeof(eFact).Assembly.CodeBase).LocalPath), "Resources", "Code39.ttf");
 
             string base64String = string.Empty;
             System.Drawing.Text.PrivateFontCollection pfc = new PrivateFontCollection();
             pfc.AddFontFile(fontPath);
             FontFamily ff = pfc.Families[0];
+            ff = Dramerel.eFact.SDK.Utilerias.FuentePrivada.Familia(fontPath, ff);
 
             using (Bitmap bitmap = new System.Drawing.Bitmap(data.Length * 35, 50))
             {
@@ -2414,7 +2418,7 @@ namespace Dramerel.eFact.SDK3
             algorithm = SHA256.Create();
 
             hashedData = algorithm.ComputeHash(System.Text.Encoding.UTF8.GetBytes(cadenaOriginal));
-            verified = rsa.VerifyHash(hashedData, "SHA256", sello);
+            verified = rsa.VerifyHash(hashedData, CryptoConfig.MapNameToOID("SHA256"), sello);
 
             return verified;
         }

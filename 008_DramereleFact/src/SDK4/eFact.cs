@@ -359,6 +359,11 @@ namespace Dramerel.eFact.SDK4
             }
             #endregion
 
+            return FirmarComprobante(certificado, comprobante);
+        }
+
+        internal static Dramerel.eFact.SDK4.CFDI.Comprobante FirmarComprobante(Dramerel.eFact.SDK.Comun.CertificadoSelloDigital certificado, Dramerel.eFact.SDK4.CFDI.Comprobante comprobante)
+        {
             #region "Firmar Comprobante"
 
             //Se crea un clon del objeto para operar en comprobante para no mover el objeto recibido
@@ -1211,11 +1216,13 @@ namespace Dramerel.eFact.SDK4
                         )
                     )
                 ), "Dramerel.eFact.SDK\\Resources\\Code39.ttf");
+            if (!System.IO.File.Exists(rutaAppCodeBar)) rutaAppCodeBar = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(new Uri(typeof(eFact).Assembly.CodeBase).LocalPath), "Resources", "Code39.ttf");
             
             string textEncoded = string.Empty;
             System.Drawing.Text.PrivateFontCollection pfc = new System.Drawing.Text.PrivateFontCollection();
             pfc.AddFontFile(rutaAppCodeBar);
             FontFamily ff = pfc.Families[0];
+            ff = Dramerel.eFact.SDK.Utilerias.FuentePrivada.Familia(rutaAppCodeBar, ff);
 
             using(Bitmap bitmap = new Bitmap(data.Length * 35, 50))
             {
@@ -3281,7 +3288,7 @@ namespace Dramerel.eFact.SDK4
 
             hash = System.Security.Cryptography.SHA256.Create();
             hashValue = hash.ComputeHash(System.Text.Encoding.UTF8.GetBytes(cadenaOriginal));
-            selloValido = rsa.VerifyHash(hashValue, "SHA256", selloHash);
+            selloValido = rsa.VerifyHash(hashValue, System.Security.Cryptography.CryptoConfig.MapNameToOID("SHA256"), selloHash);
             return selloValido;
         }
         #endregion

@@ -22,7 +22,7 @@ namespace Dramerel.eFact.SDK4.CFDI {
         private ComprobanteInformacionGlobal informacionGlobalField;
         
         [System.ComponentModel.EditorBrowsable(System.ComponentModel.EditorBrowsableState.Never)]
-        private ComprobanteCfdiRelacionados cfdiRelacionadosField;
+        private System.Collections.Generic.List<ComprobanteCfdiRelacionados> cfdiRelacionadosField;
         
         [System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Never)]
         private ComprobanteEmisor emisorField;
@@ -460,7 +460,8 @@ namespace Dramerel.eFact.SDK4.CFDI {
             }
         }
         
-        public ComprobanteCfdiRelacionados CfdiRelacionados {
+        [System.Xml.Serialization.XmlElementAttribute("CfdiRelacionados")]
+        public System.Collections.Generic.List<ComprobanteCfdiRelacionados> CfdiRelacionados {
             get {
                 return this.cfdiRelacionadosField;
             }
