@@ -1,12 +1,12 @@
 // Client proxies of the web services the SDK calls, as "Add Web Reference" generates them
-// (System.Web.Services SoapHttpClientProtocol), with only the operations the SDK calls.
+// (System.Web.Services SoapHttpClientProtocol, through ServicioSoap.cs), with only the operations the SDK calls.
 
 namespace Dramerel.eFact.SDK.PAC.Ateb.Timbrado3 {
     [System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1099.0")]
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     [System.ComponentModel.DesignerCategoryAttribute("code")]
     [System.Web.Services.WebServiceBindingAttribute(Name="wsTimbradoSoap", Namespace="http://tempuri.org/")]
-    public partial class wsTimbrado : System.Web.Services.Protocols.SoapHttpClientProtocol {
+    public partial class wsTimbrado : Dramerel.eFact.SDK.PAC.ServicioSoap {
         public AuthenticationHeader AuthenticationHeaderValue;
         public ResponseHeader ResponseHeaderValue;
 
@@ -71,7 +71,7 @@ namespace Dramerel.eFact.SDK.PAC.Ateb.CFDIRecupera3 {
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     [System.ComponentModel.DesignerCategoryAttribute("code")]
     [System.Web.Services.WebServiceBindingAttribute(Name="wsTimbradoRecSoap", Namespace="http://tempuri.org/")]
-    public partial class wsTimbradoRec : System.Web.Services.Protocols.SoapHttpClientProtocol {
+    public partial class wsTimbradoRec : Dramerel.eFact.SDK.PAC.ServicioSoap {
         public AuthenticationHeader AuthenticationHeaderValue;
         public ResponseHeader ResponseHeaderValue;
 
@@ -136,7 +136,7 @@ namespace Dramerel.eFact.SDK.PAC.Pruebas.CancelacionTimbrado {
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     [System.ComponentModel.DesignerCategoryAttribute("code")]
     [System.Web.Services.WebServiceBindingAttribute(Name="wsTimbradoSoap", Namespace="http://tempuri.org/")]
-    public partial class CancelacionServices : System.Web.Services.Protocols.SoapHttpClientProtocol {
+    public partial class CancelacionServices : Dramerel.eFact.SDK.PAC.ServicioSoap {
         public AuthenticationHeader AuthenticationHeaderValue;
         public TestConfigHeader TestConfigHeaderValue;
         public ResponseHeader ResponseHeaderValue;
@@ -209,7 +209,7 @@ namespace Dramerel.eFact.SDK.PAC.Ateb.Cancelacion {
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     [System.ComponentModel.DesignerCategoryAttribute("code")]
     [System.Web.Services.WebServiceBindingAttribute(Name="CancelaServiceSoap", Namespace="http://tempuri.org/")]
-    public partial class CancelaService : System.Web.Services.Protocols.SoapHttpClientProtocol {
+    public partial class CancelaService : Dramerel.eFact.SDK.PAC.ServicioSoap {
         public AuthenticationHeader AuthenticationHeaderValue;
 
         public CancelaService() {
@@ -237,7 +237,7 @@ namespace Dramerel.eFact.SDK.PAC.Ateb.Pruebas.Cancelacion {
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     [System.ComponentModel.DesignerCategoryAttribute("code")]
     [System.Web.Services.WebServiceBindingAttribute(Name="CancelaServiceSoap", Namespace="http://tempuri.org/")]
-    public partial class CancelaService : System.Web.Services.Protocols.SoapHttpClientProtocol {
+    public partial class CancelaService : Dramerel.eFact.SDK.PAC.ServicioSoap {
         public AuthenticationHeader AuthenticationHeaderValue;
 
         public CancelaService() {
@@ -265,7 +265,7 @@ namespace Dramerel.eFact.SDK.PAC.Ateb.CancelacionServices {
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     [System.ComponentModel.DesignerCategoryAttribute("code")]
     [System.Web.Services.WebServiceBindingAttribute(Name="CancelacionServicesSoap", Namespace="http://tempuri.org/")]
-    public partial class CancelacionServices : System.Web.Services.Protocols.SoapHttpClientProtocol {
+    public partial class CancelacionServices : Dramerel.eFact.SDK.PAC.ServicioSoap {
         public AuthenticationHeader AuthenticationHeaderValue;
 
         public CancelacionServices() {
@@ -342,7 +342,7 @@ namespace Dramerel.eFact.SDK.PAC.Ateb.Pruebas.CancelacionServicesNew {
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     [System.ComponentModel.DesignerCategoryAttribute("code")]
     [System.Web.Services.WebServiceBindingAttribute(Name="CancelacionServicesSoap", Namespace="http://tempuri.org/")]
-    public partial class CancelacionServices : System.Web.Services.Protocols.SoapHttpClientProtocol {
+    public partial class CancelacionServices : Dramerel.eFact.SDK.PAC.ServicioSoap {
         public AuthenticationHeader AuthenticationHeaderValue;
 
         public CancelacionServices() {
@@ -419,7 +419,7 @@ namespace Dramerel.eFact.SDK.PAC.Ateb.ValidaCFD {
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     [System.ComponentModel.DesignerCategoryAttribute("code")]
     [System.Web.Services.WebServiceBindingAttribute(Name="Service1Soap", Namespace="http://tempuri.org/")]
-    public partial class Service1 : System.Web.Services.Protocols.SoapHttpClientProtocol {
+    public partial class Service1 : Dramerel.eFact.SDK.PAC.ServicioSoap {
         public AuthenticationSoapHeader AuthenticationSoapHeaderValue;
 
         public Service1() {
@@ -447,7 +447,7 @@ namespace Dramerel.eFact.SDK.PAC.Ateb.Pruebas.ValidaCFD {
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     [System.ComponentModel.DesignerCategoryAttribute("code")]
     [System.Web.Services.WebServiceBindingAttribute(Name="Service1Soap", Namespace="http://tempuri.org/")]
-    public partial class Service1 : System.Web.Services.Protocols.SoapHttpClientProtocol {
+    public partial class Service1 : Dramerel.eFact.SDK.PAC.ServicioSoap {
         public AuthenticationSoapHeader AuthenticationSoapHeaderValue;
 
         public Service1() {

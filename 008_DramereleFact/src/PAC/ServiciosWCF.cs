@@ -1,12 +1,12 @@
 // Client proxies, as "Add Web Reference" generates them for a WCF service (basicHttpBinding), of SAT's
-// ConsultaCFDIService and the SDK's licence/statistics service, with only the operations the SDK calls.
+// ConsultaCFDIService and the SDK's licence/statistics service, with only the operations the SDK calls (base: ServicioSoap.cs).
 
 namespace Dramerel.eFact.SDK.SAT.Pruebas.ConsultaCFDIService {
     [System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1099.0")]
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     [System.ComponentModel.DesignerCategoryAttribute("code")]
     [System.Web.Services.WebServiceBindingAttribute(Name="BasicHttpBinding_IConsultaCFDIService", Namespace="http://tempuri.org/")]
-    public partial class ConsultaCFDIService : System.Web.Services.Protocols.SoapHttpClientProtocol {
+    public partial class ConsultaCFDIService : Dramerel.eFact.SDK.PAC.ServicioSoap {
         public ConsultaCFDIService() {
             this.Url = "https://consultaqr.facturaelectronica.sat.gob.mx/ConsultaCFDIService.svc";
         }
@@ -34,7 +34,7 @@ namespace Dramerel.eFact.SDK.ServicioAdmonLicencia {
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     [System.ComponentModel.DesignerCategoryAttribute("code")]
     [System.Web.Services.WebServiceBindingAttribute(Name="BasicHttpBinding_IServiceCFDValidator", Namespace="http://tempuri.org/")]
-    public partial class ServiceCFDValidator : System.Web.Services.Protocols.SoapHttpClientProtocol {
+    public partial class ServiceCFDValidator : Dramerel.eFact.SDK.PAC.ServicioSoap {
         public ServiceCFDValidator() {
             this.Url = "http://validador.empresa.example/ServiceCFDValidator.svc";
         }

@@ -448,6 +448,11 @@ namespace Dramerel.eFact.SDK4
             {
                 throw new Exception("Licencia Inválida.");
             }
+            return TimbrarComprobanteServicio(licencia, comprobanteFirmado, myProxy);
+        }
+
+        internal static Dramerel.eFact.SDK4.CFDI.Comprobante TimbrarComprobanteServicio(Dramerel.eFact.SDK.Comun.Licencia licencia, Dramerel.eFact.SDK4.CFDI.Comprobante comprobanteFirmado, WebProxy myProxy)
+        {
             #endregion
 
             #region "Timbrar CFD"
@@ -622,6 +627,11 @@ namespace Dramerel.eFact.SDK4
             {
                 throw new Exception("Licencia Inválida.");
             }
+            return CFDIRecoveryComprobanteServicio(licencia, comprobanteFirmado, myProxy);
+        }
+
+        internal static Dramerel.eFact.SDK4.CFDI.Comprobante CFDIRecoveryComprobanteServicio(Dramerel.eFact.SDK.Comun.Licencia licencia, Dramerel.eFact.SDK4.CFDI.Comprobante comprobanteFirmado, WebProxy myProxy)
+        {
             #endregion
 
             #region "Timbrar CFD"
@@ -781,6 +791,11 @@ namespace Dramerel.eFact.SDK4
             {
                 throw new Exception("Licencia Inválida.");
             }
+            return CancelarComprobanteServicio(licencia, certificado, comprobanteTimbrado, folioSustitucion, motivo, myProxy);
+        }
+
+        internal static string CancelarComprobanteServicio(Dramerel.eFact.SDK.Comun.Licencia licencia, Dramerel.eFact.SDK.Comun.CertificadoSelloDigital certificado, Dramerel.eFact.SDK4.CFDI.Comprobante comprobanteTimbrado, string folioSustitucion, string motivo, WebProxy myProxy)
+        {
 
             //Cancelar PAC
             //Asignar campos necesarios para el PAC
@@ -1294,6 +1309,11 @@ namespace Dramerel.eFact.SDK4
             {
                 throw new Exception("Licencia Inválida.");
             }
+            return SolicitudCancelacionServicio(licencia, certificadoEmisor, comprobanteTimbrado, folioSustitucion, motivo, myProxy);
+        }
+
+        internal static CancelcionServiceResponse SolicitudCancelacionServicio(Dramerel.eFact.SDK.Comun.Licencia licencia, Dramerel.eFact.SDK.Comun.CertificadoSelloDigital certificadoEmisor, Dramerel.eFact.SDK4.CFDI.Comprobante comprobanteTimbrado, string folioSustitucion, string motivo, WebProxy myProxy)
+        {
 
             //Cancelar PAC
             //Asignar campos necesarios para el PAC
@@ -1784,6 +1804,11 @@ namespace Dramerel.eFact.SDK4
             {
                 throw new Exception("Licencia Inválida.");
             }
+            return AceptacionORechazoServicio(licencia, certificadoReceptor, comprobanteTimbrado, respuesta, myProxy);
+        }
+
+        internal static CancelcionServiceResponse AceptacionORechazoServicio(Dramerel.eFact.SDK.Comun.Licencia licencia, Dramerel.eFact.SDK.Comun.CertificadoSelloDigital certificadoReceptor, Dramerel.eFact.SDK4.CFDI.Comprobante comprobanteTimbrado, eFact.RespuestaSolicitud respuesta, WebProxy myProxy)
+        {
 
             //Cancelar PAC
             //Asignar campos necesarios para el PAC
@@ -1971,6 +1996,11 @@ namespace Dramerel.eFact.SDK4
             {
                 throw new Exception("Licencia Inválida.");
             }
+            return ConsultaVigenciaServicio(licencia, comprobanteTimbrado, myProxy);
+        }
+
+        internal static ConsultaServiceResponse ConsultaVigenciaServicio(Dramerel.eFact.SDK.Comun.Licencia licencia, Dramerel.eFact.SDK4.CFDI.Comprobante comprobanteTimbrado, WebProxy myProxy)
+        {
 
             //Test
             if (ValidTestRFC(licencia.RFC)) { TestMode = true; }
@@ -2101,6 +2131,11 @@ namespace Dramerel.eFact.SDK4
             {
                 throw new Exception("Licencia Inválida.");
             }
+            return ConsultaQRSATServicio(licencia, comprobanteTimbrado, myProxy);
+        }
+
+        internal static ConsultaServiceResponse ConsultaQRSATServicio(Dramerel.eFact.SDK.Comun.Licencia licencia, Dramerel.eFact.SDK4.CFDI.Comprobante comprobanteTimbrado, WebProxy myProxy)
+        {
 
             //Test
             if (ValidTestRFC(licencia.RFC)) { TestMode = true; }
