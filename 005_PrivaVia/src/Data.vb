@@ -24,7 +24,7 @@ Public Class Data
                                                empresa)
                 joaquinh.Core.Sql.MsSql.CommandTimeout = 0
 
-                joaquinh.Core.Sql.MsSql.ExecuteQuery(achSQLStatement, aht, Configuration.ConnectionString)
+                joaquinh.Core.Sql.MsSql.ExecuteQuery(achSQLStatement, aht, saveXML.Configuration.ConnectionString)
                 achSQLStatement = Nothing
                 Return aht
             Catch ex As Exception

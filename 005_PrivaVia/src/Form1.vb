@@ -90,7 +90,7 @@ Public Class Form1
         Dim resultado(2) As Integer
         ' Only files in the XML subfolder of _rutaXML are read. With none, the progress bar stays
         ' at 0 and the counters are not changed.
-        Dim files As String() = Directory.GetFiles(_rutaXML & "\XML", "*.XML")    'Arreglo de rutas + archivos
+        Dim files As String() = Directory.GetFiles(_rutaXML & "\XML", "*.XML").Select(Function(f) _rutaXML & "\XML\" & Path.GetFileName(f)).ToArray()    'Arreglo de rutas + archivos
         Dim archivo As String
         Dim archivoLOG As String
         'Inicializar contadores

@@ -9,7 +9,7 @@ Imports System.Drawing
 Imports System.Drawing.Imaging
 
 Namespace Utilerias
-Friend Class AccesoDisco
+Public Class AccesoDisco
 
     Public Shared Function ExtraeCer(myfile As String) As Array
 
@@ -96,7 +96,7 @@ Friend Class AccesoDisco
         Dim read As Image = code.Encode(stringencode, System.Text.Encoding.UTF8)
         Dim src As Rectangle = New Rectangle()
         Dim enterprise As Bitmap = New Bitmap(read)
-        enterprise.Save(rutaArchivo, ImageFormat.Bmp)
+        enterprise.Save(rutaArchivo.Replace("\"c, Path.DirectorySeparatorChar), ImageFormat.Bmp)
 
     End Sub
 
@@ -112,7 +112,7 @@ Friend Class AccesoDisco
         code.QRCodeForegroundColor = Drawing.Color.Black
         Dim read As Image = code.Encode(stringencode, System.Text.Encoding.UTF8)
 
-        read.Save(rutaArchivo, ImageFormat.Bmp)
+        read.Save(rutaArchivo.Replace("\"c, Path.DirectorySeparatorChar), ImageFormat.Bmp)
         read.Dispose()
         read = Nothing
 
