@@ -224,7 +224,7 @@ Public Class FrmEmpresaAño
         Dim registros As Integer = 0
 
         For Each empresa In empresasSeleccionadas
-            For Each year In yearsSeleccionados
+            For Each year As String In yearsSeleccionados
                 ' Pairs with no inventory rows are skipped, so they add nothing to the total.
                 If _numeroRegistros.Contains(empresa & ":" & year) Then
                     registros += _numeroRegistros(empresa & ":" & year)

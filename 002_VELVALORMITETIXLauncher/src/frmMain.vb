@@ -20,6 +20,7 @@ Public Class frmMain
     Private _dbPwd As String
     Private _dbWin As String
     Private _dbCnxStr As String
+    Private _googleUrl As String = "https://maps.googleapis.com"
     Private timeStamp As String = Now().ToString("yyyyMMddHHmmss")
     Private _assembly As Assembly
 
@@ -138,7 +139,7 @@ Public Class frmMain
                     If Latitud Is Nothing Then
                         ' Commas are removed from the name and town, so the only commas left in
                         ' the query are the separators added here.
-                        Dim _url As String = "https://maps.googleapis.com/maps/api/place/textsearch/xml?query=" + nombreEmpresa.Trim().Replace(",", "") + ", " + poblacionEmpresa.Trim.Replace(",", "") + ", Mexico&key=YOUR_GOOGLE_API_KEY"
+                        Dim _url As String = _googleUrl + "/maps/api/place/textsearch/xml?query=" + nombreEmpresa.Trim().Replace(",", "") + ", " + poblacionEmpresa.Trim.Replace(",", "") + ", Mexico&key=YOUR_GOOGLE_API_KEY"
                         Dim _xmlResultado As String
                         Dim _client As New WebClient()
 
@@ -177,7 +178,7 @@ Public Class frmMain
                         Else
                             ' This is the fallback when the place search status is not OK. It
                             ' looks up the street address instead and stores no place id.
-                            Dim _urlGeocode As String = "https://maps.googleapis.com/maps/api/geocode/xml?address=" + direccionEmpresa.Trim + ", " + coloniaEmpresa.Trim + ", " + poblacionEmpresa.Trim + ", Mexico"
+                            Dim _urlGeocode As String = _googleUrl + "/maps/api/geocode/xml?address=" + direccionEmpresa.Trim + ", " + coloniaEmpresa.Trim + ", " + poblacionEmpresa.Trim + ", Mexico"
                             Dim _xmlGeocode As String
                             Dim _clientGeocode As New WebClient()
 
@@ -311,6 +312,8 @@ Public Class frmMain
                         _dbPwd = params
                     Case "autowin"
                         _dbWin = params
+                    Case "google"
+                        _googleUrl = params
                 End Select
             End If
         Next

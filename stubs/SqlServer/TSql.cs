@@ -43,7 +43,7 @@ namespace SqlServerStandIn
             {
                 char c = s[i];
                 if (char.IsWhiteSpace(c)) { sp = true; i++; continue; }
-                if (c == '-' && At(s, i + 1) == '-') { while (i < s.Length && s[i] != '\n') i++; sp = true; continue; }
+                if (c == '-' && At(s, i + 1) == '-') { while (i < s.Length && s[i] != '\n' && s[i] != '\r') i++; sp = true; continue; }
                 if (c == '/' && At(s, i + 1) == '*') { int e = s.IndexOf("*/", i + 2, StringComparison.Ordinal); i = e < 0 ? s.Length : e + 2; sp = true; continue; }
                 int st = i;
                 if ((c == 'N' || c == 'n') && At(s, i + 1) == '\'') { i++; c = '\''; st = i; }
@@ -95,22 +95,26 @@ namespace SqlServerStandIn
 
         static char At(string s, int i) => i < s.Length ? s[i] : '\0';
 
-        /// <summary>Splits a batch into GO batches, then into statements (by ';' or by a new statement keyword at top level).</summary>
+        /// <summary>Splits a batch into GO batches, then into statements (by ';' or by a new statement keyword at top level).
+        /// IF (condition) keeps the one statement after it.</summary>
         public static List<List<Tok>> Split(string text)
         {
             var res = new List<List<Tok>>();
             foreach (var part in Regex.Split(text, @"^[ \t]*GO[ \t]*(?:--[^\n]*)?\r?$", RegexOptions.Multiline | RegexOptions.IgnoreCase))
             {
                 var toks = Tokenize(part);
-                var cur = new List<Tok>(); int depth = 0;
+                var cur = new List<Tok>(); int depth = 0, body = 0;
                 for (int i = 0; i < toks.Count; i++)
                 {
                     var t = toks[i];
                     if (t.Is("(")) depth++;
                     if (t.Is(")")) depth--;
-                    if (depth == 0 && t.Is(";")) { if (cur.Count > 0) res.Add(cur); cur = new List<Tok>(); continue; }
-                    if (depth == 0 && t.K == K.Id && cur.Count > 0 && StartsNew(t.T.ToUpperInvariant(), cur, toks[i - 1]))
-                    { res.Add(cur); cur = new List<Tok>(); }
+                    if (depth == 0 && t.Is(";")) { if (cur.Count > 0) res.Add(cur); cur = new List<Tok>(); body = 0; continue; }
+                    if (depth == 0 && t.K == K.Id && cur.Count > 0 && StartsNew(t.T.ToUpperInvariant(), cur[body], toks[i - 1]))
+                    {
+                        if (Upper(cur[0]) == "IF" && body == 0) body = cur.Count;
+                        else { res.Add(cur); cur = new List<Tok>(); body = 0; }
+                    }
                     cur.Add(t);
                 }
                 if (cur.Count > 0) res.Add(cur);
@@ -118,9 +122,9 @@ namespace SqlServerStandIn
             return res;
         }
 
-        static bool StartsNew(string kw, List<Tok> cur, Tok prev)
+        static bool StartsNew(string kw, Tok head, Tok prev)
         {
-            string first = cur[0].K == K.Id ? cur[0].T.ToUpperInvariant() : "";
+            string first = head.K == K.Id ? head.T.ToUpperInvariant() : "";
             if (prev.Is("ON") || prev.Is("FOR")) return false;
             switch (kw)
             {
@@ -158,6 +162,16 @@ namespace SqlServerStandIn
             var st = new PgStatement();
             foreach (var t in toks) if (t.Name != null && !st.Spelling.ContainsKey(t.T.ToLowerInvariant())) st.Spelling[t.T.ToLowerInvariant()] = t.T;
             toks = new List<Tok>(toks);
+            if (Upper(toks[0]) == "IF")
+            {
+                // IF [NOT] EXISTS (query) statement: a DO block with the statement translated as usual.
+                int close = Match(toks, toks.FindIndex(x => x.Is("(")));
+                string body = "IF " + Render(X(toks.GetRange(1, close), st)) + " THEN " + Translate(toks.GetRange(close + 1, toks.Count - close - 1), names).Sql + "; END IF;";
+                string tag = "$$";
+                for (int n = 0; body.Contains(tag); n++) tag = "$if" + n + "$";
+                st.Sql = "DO " + tag + " BEGIN " + body + " END " + tag;
+                return st;
+            }
             if (Upper(toks[0]) == "DELETE" && toks.Count > 1 && Upper(toks[1]) != "FROM") toks.Insert(1, new Tok(K.Id, "FROM", true));
             if ((Upper(toks[0]) == "CREATE" || Upper(toks[0]) == "ALTER") && toks.Count > 2 && Upper(toks[1]) == "TABLE") Ddl(toks, names);
             st.Sql = Render(X(toks, st));
