@@ -940,7 +940,8 @@ namespace NorbeRia
                         smtp.Host = EMailServer;
                         smtp.Port = Convert.ToInt32(EMailPuerto);
                         smtp.DeliveryMethod = System.Net.Mail.SmtpDeliveryMethod.Network;
-                        smtp.UseDefaultCredentials = true;
+                        // The credentials set below replace the default ones (Mono refuses true here).
+                        smtp.UseDefaultCredentials = false;
                         
                         if (EMailServer.Contains("gmail"))
                         {
@@ -1022,7 +1023,7 @@ namespace NorbeRia
                 }
 
                 str.WriteStr(SessionId + ".-----------------------------------------------------------FIN", path);
-                Response.Redirect("~/EnviaCorreoResult.aspx?SId=" + SessionId + "Folio=" + SacVtaC + SacFactC);
+                Response.Redirect("~/EnviaCorreoResult.aspx?SId=" + SessionId + "&Folio=" + SacVtaC + SacFactC);
             }
         }
     }

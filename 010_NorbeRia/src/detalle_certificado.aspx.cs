@@ -299,13 +299,13 @@ namespace NorbeRia
                         if (vigenDesde.ToString() != "")
                         {
                             string[] sVigenDesde = vigenDesde.ToString().Split('/');
-                            iCertValidoDesde = sVigenDesde[1] + "/" + sVigenDesde[0] + "/" + sVigenDesde[2].Substring(1, 4);
+                            iCertValidoDesde = sVigenDesde[1] + "/" + sVigenDesde[0] + "/" + sVigenDesde[2].Substring(0, 4);
                         }
 
                         if (vigenHasta.ToString() != "")
                         {
                             string[] sVigenHasta = vigenHasta.ToString().Split('/');
-                            iCertValidoHasta = sVigenHasta[1] + "/" + sVigenHasta[0] + "/" + sVigenHasta[2].Substring(1, 4);
+                            iCertValidoHasta = sVigenHasta[1] + "/" + sVigenHasta[0] + "/" + sVigenHasta[2].Substring(0, 4);
                         }
                         Thread.CurrentThread.CurrentCulture = System.Globalization.CultureInfo.CreateSpecificCulture("en-US");
                     }

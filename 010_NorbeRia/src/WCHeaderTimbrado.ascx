@@ -1,0 +1,2 @@
+<%@ Control Language="C#" AutoEventWireup="true" Inherits="NorbeRia.WCHeaderTimbrado" %>
+<div><%= NorbeRia.Globales.NombreEmpresa %></div>
