@@ -286,7 +286,7 @@ Public Class ComercioDigital
         pwd = Web.HttpUtility.UrlEncode(pwd)
 
 
-        Dim strurl As String = "https://" & host & "/" & serv & "/timbrarV5.aspx"
+        Dim strurl As String = Direccion("https://" & host & "/" & serv & "/timbrarV5.aspx", My.MySettings.Default.ComercioDigital)
         Dim status As Net.HttpStatusCode
         Try
             Dim encoding As New System.Text.UTF8Encoding
@@ -376,7 +376,7 @@ Public Class ComercioDigital
         Dim status As Net.HttpStatusCode
 
 
-        Dim strurl As String = "https://" & host & "/" & serv & "/timbrarV5"
+        Dim strurl As String = Direccion("https://" & host & "/" & serv & "/timbrarV5", My.MySettings.Default.ComercioDigital)
         Try
             ' SecurityProtocol is process-wide. Setting it to Tls12 alone replaces any other
             ' protocols for every later connection, and it must be set before the request is
@@ -393,7 +393,7 @@ Public Class ComercioDigital
             req.Headers.Add("tipo", "XML")
 
 
-            req.Host = host
+            req.Host = req.RequestUri.Authority
             req.ContentLength = bytes.Length
             req.Headers.Add("zip", "NO")
 
@@ -478,10 +478,10 @@ Public Class ComercioDigital
         pwd = Web.HttpUtility.UrlEncode(pwd)
 
 
-        Dim strurl As String = "https://" & host & "/" & serv & "/timbrar.aspx?rfc=" & rfc & "&pwd=" & pwd
+        Dim strurl As String = Direccion("https://" & host & "/" & serv & "/timbrar.aspx?rfc=" & rfc & "&pwd=" & pwd, My.MySettings.Default.ComercioDigital)
         ' This copy leaves out pwd, so the console line and the returned error text never carry
         ' the password.
-        Dim strurlLog As String = "https://" & host & "/" & serv & "/timbrar.aspx?rfc=" & rfc
+        Dim strurlLog As String = Direccion("https://" & host & "/" & serv & "/timbrar.aspx?rfc=" & rfc, My.MySettings.Default.ComercioDigital)
         If es_prueba Then
             strurl = strurl & "&tipo=PRUEBA"
         End If

@@ -39,7 +39,7 @@ Public Class Diversa
             timbre.Headers.Add("x-auth-token", cToken.Trim())
             ' A non-success HTTP status raises WebException, so a rejected invoice goes to the
             ' catch block and nothing is written to CFDIS.
-            Resultado = timbre.UploadString(urlAmbiente, "POST", XmlCompleto)
+            Resultado = timbre.UploadString(Direccion(urlAmbiente, My.MySettings.Default.Diverza), "POST", XmlCompleto)
             ' Written before the QR and chain steps because both read this saved reply.
             System.IO.File.WriteAllText(CarpetaSalida & ArchivoOrigen, Resultado)
             ' Drops the last three characters, so "FACT1.XML" becomes "FACT1.BMP"; a name shorter
@@ -97,7 +97,7 @@ Public Class Diversa
             ' Same flow as Timbrar; the file content is not checked for CFDI version here.
             Dim timbre As WebClient = New WebClient
             timbre.Headers.Add("x-auth-token", cToken.Trim())
-            Resultado = timbre.UploadString(urlAmbiente, "POST", XmlCompleto)
+            Resultado = timbre.UploadString(Direccion(urlAmbiente, My.MySettings.Default.Diverza), "POST", XmlCompleto)
             System.IO.File.WriteAllText(CarpetaSalida & ArchivoOrigen, Resultado)
             Utilerias.AccesoDisco.GenerarQC(Utilerias.AccesoDisco.GeneraDatosQR(CarpetaSalida & ArchivoOrigen), CarpetaSalida & ArchivoOrigen.Substring(0, ArchivoOrigen.Length - 3) & "BMP")
             Utilerias.AccesoDisco.GeneradorCadenasOrginal(CarpetaSalida & ArchivoOrigen)
@@ -149,7 +149,7 @@ Public Class Diversa
             ' from it.
             Dim timbre As WebClient = New WebClient
             timbre.Headers.Add("x-auth-token", cToken.Trim())
-            Resultado = timbre.UploadString(urlAmbiente, "POST", XmlCompleto)
+            Resultado = timbre.UploadString(Direccion(urlAmbiente, My.MySettings.Default.Diverza), "POST", XmlCompleto)
             System.IO.File.WriteAllText(CarpetaSalida & ArchivoOrigen, Resultado)
             Utilerias.AccesoDisco.GenerarQC(Utilerias.AccesoDisco.GeneraDatosQR(CarpetaSalida & ArchivoOrigen), CarpetaSalida & ArchivoOrigen.Substring(0, ArchivoOrigen.Length - 3) & "BMP")
             Utilerias.AccesoDisco.GeneradorCadenasOrginal(CarpetaSalida & ArchivoOrigen)

@@ -52,7 +52,7 @@ Public Class Diversa2
 
             ' Sets the encoding used to turn cXml into request bytes and to decode the response.
             client.Encoding = Encoding.GetEncoding("UTF-8")
-            cCodigo = client.UploadString(URL, "POST", cXml)
+            cCodigo = client.UploadString(Direccion(URL, My.MySettings.Default.Diverza), "POST", cXml)
 
             File.WriteAllText(cPathCfdis & cFileSinPath, cCodigo)
             ' Swaps the last three characters for BMP, so A1.XML becomes A1.BMP. This assumes a
@@ -133,7 +133,7 @@ Public Class Diversa2
 
             byteData = utfEncoding.GetBytes(postData)
 
-            postReq = CType(WebRequest.Create(URL), HttpWebRequest)
+            postReq = CType(WebRequest.Create(Direccion(URL, My.MySettings.Default.Diverza)), HttpWebRequest)
             postReq.Method = "POST"
             postReq.KeepAlive = True
             postReq.CookieContainer = cookieJar
@@ -283,7 +283,7 @@ Public Class Diversa2
 
             byteData = utfEncoding.GetBytes(postData)
 
-            postReq = CType(WebRequest.Create(URL), HttpWebRequest)
+            postReq = CType(WebRequest.Create(Direccion(URL, My.MySettings.Default.Diverza)), HttpWebRequest)
             postReq.Method = "POST"
             postReq.KeepAlive = True
             postReq.CookieContainer = cookieJar
@@ -426,7 +426,7 @@ Public Class Diversa2
 
             byteData = utfEncoding.GetBytes(postData)
 
-            postReq = CType(WebRequest.Create(URL), HttpWebRequest)
+            postReq = CType(WebRequest.Create(Direccion(URL, My.MySettings.Default.Diverza)), HttpWebRequest)
             postReq.Method = "POST"
             postReq.KeepAlive = True
             postReq.CookieContainer = cookieJar
@@ -537,7 +537,7 @@ Public Class Diversa2
         Try
             Dim client As WebClient = New WebClient()
             client.Headers.Add("x-auth-token", cToken.Trim)
-            cCodigo = client.UploadString(URL, "POST", cXml)
+            cCodigo = client.UploadString(Direccion(URL, My.MySettings.Default.Diverza), "POST", cXml)
             File.WriteAllText(cPathCfdis & cFileSinPath, cCodigo)
             Utilerias.AccesoDisco.GenerarQC(Utilerias.AccesoDisco.GeneraDatosQR(cPathCfdis & cFileSinPath), cPathCfdis & cFileSinPath.Substring(0, cFileSinPath.Length - 3) & "BMP")
             Utilerias.AccesoDisco.GeneradorCadenasOrginal(cPathCfdis & cFileSinPath)

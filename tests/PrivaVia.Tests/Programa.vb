@@ -6,6 +6,9 @@ Imports System.Security.Cryptography.X509Certificates
 Imports System.Xml
 Imports System.Xml.Xsl
 
+' The test classes share one X display and close its dialogs, so they run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Runs PrivaVia.exe as its users do: its rows in the database (through the SQL Server stand-in),
 ''' a folder of sealed receipts, the program started with its one argument, and each dialog it
