@@ -11,6 +11,7 @@ using System.Xml;
 using QRCoder;
 using System.Web.UI.HtmlControls;
 using System.Xml.Serialization;
+using Dramerel.eFact.ConfigParser;
 
 
 

@@ -16,6 +16,8 @@ namespace NorbeRia
     using System.Xml;
     using System.Xml.Serialization;
     using NorbeRia.dbSAC;
+    using Dramerel.eFact.ConfigParser;
+    using Dramerel.eFact.SDK4.CFDI;
 
     public class genera_cfdi_factura_global : Page
     {

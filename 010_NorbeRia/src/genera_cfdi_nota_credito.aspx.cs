@@ -10,6 +10,7 @@ using Dramerel.eFact.SDK.Comun;
 using Dramerel.eFact.SDK4;
 using Dramerel.eFact.SDK4.CFDI;
 using NorbeRia.dbSAC;
+using Dramerel.eFact.ConfigParser;
 
 namespace NorbeRia
 {

@@ -298,6 +298,13 @@ CREATE OR REPLACE FUNCTION public.round(double precision, int) RETURNS double pr
                     if (rp == null) throw new SqlError(137, "Must declare the scalar variable \"" + s.Params[i] + "\".");
                     cmd.Parameters.Add(Param("p" + i, rp.Value));
                 }
+                // Unconstrained numeric columns come as text: PostgreSQL's products and quotients carry
+                // scales System.Decimal cannot hold; like SQL Server, their scale is capped (here at 10).
+                bool[] texto = new bool[0];
+                if (!noRows)
+                    using (var d = cmd.ExecuteReader(System.Data.CommandBehavior.SchemaOnly))
+                        texto = Enumerable.Range(0, d.FieldCount).Select(i => d.GetDataTypeName(i) == "numeric").ToArray();
+                if (texto.Contains(true)) cmd.UnknownResultTypeList = texto;
                 using (var r = cmd.ExecuteReader())
                 {
                     if (r.FieldCount == 0 || noRows)
@@ -314,10 +321,16 @@ CREATE OR REPLACE FUNCTION public.round(double precision, int) RETURNS double pr
                         string n = r.GetName(i);
                         cols[i] = s.Spelling.TryGetValue(n, out var sp) || names.TryGetValue(n, out sp) ? sp : n;
                         if (n == "?column?") cols[i] = "";
-                        types[i] = r.GetFieldType(i);
+                        types[i] = i < texto.Length && texto[i] ? typeof(decimal) : r.GetFieldType(i);
                     }
                     var rows = new List<object[]>();
-                    while (r.Read()) { var v = new object[cols.Length]; r.GetValues(v); rows.Add(v); }
+                    while (r.Read())
+                    {
+                        var v = new object[cols.Length]; r.GetValues(v);
+                        for (int i = 0; i < texto.Length; i++)
+                            if (texto[i] && v[i] is string t) v[i] = Math.Round(decimal.Parse(t, NumberStyles.Float, CultureInfo.InvariantCulture), 10);
+                        rows.Add(v);
+                    }
                     w.Result(cols, types, rows);
                     w.Done(doneTok, more | 0x10, rows.Count, 0xC1);
                 }

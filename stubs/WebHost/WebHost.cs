@@ -62,13 +62,15 @@ namespace WebHost
                 HttpListenerContext ctx;
                 try { ctx = listener.GetContext(); }
                 catch (Exception) { return; }
-                ThreadPool.QueueUserWorkItem(_ =>
+                // One thread per request: Response.End aborts the thread, and on pool threads Mono's
+                // HttpApplication at times fails to reset that abort and never ends the request.
+                new Thread(() =>
                 {
                     var wr = new ListenerWorkerRequest(ctx);
                     try { HttpRuntime.ProcessRequest(wr); wr.Done.WaitOne(); }
                     catch (Exception ex) { Console.Error.WriteLine(ex); }
                     try { ctx.Response.Close(); } catch { }
-                });
+                }).Start();
             }
         }
     }

@@ -20,6 +20,10 @@ namespace NorbeRia.Tests
         [InlineData("detalle_certificado.aspx?RFC=AAA010101AAA&SId=")]
         [InlineData("EnviaCorreoConfirm.aspx?VtaC=1-1-1-1-1&SId=")]
         [InlineData("genera_cfdi_factura_global_cancelacion.aspx?Folio=01,F,21&SId=")]
+        [InlineData("genera_cfdi.aspx?Folio=1,1-1-1-1-1,0,XAXX010101000,F&SId=")]
+        [InlineData("genera_cfdi_confirm.aspx?Folio=1,1-1-1-1-1,0,XAXX010101000,F&Clave=1&Tipo=S&SId=")]
+        [InlineData("genera_cfdi_factura_global.aspx?Folio=1,F,7&SId=")]
+        [InlineData("genera_cfdi_nota_credito.aspx?Folio=1,1,1,1,9&SId=")]
         public void UnaSesionDesconocidaSeRechaza(string pagina)
         {
             Assert.Contains("No existe la sesion", s.Get(pagina + "desconocida"));

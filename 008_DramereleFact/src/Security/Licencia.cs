@@ -16,8 +16,8 @@ namespace Dramerel.eFact.SDK.Comun
 
         public string RFC { get; set; }
         public string Serie { get; set; }
-        public int FolioInicial { get; set; }
-        public int FolioFinal { get; set; }
+        public long FolioInicial { get; set; }
+        public long FolioFinal { get; set; }
         public string ClaveLicenciaSDK { get; set; }
         public string PACUsuario { get; set; }
         public string PACContraseña { get; set; }
