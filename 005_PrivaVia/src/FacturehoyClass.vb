@@ -43,8 +43,8 @@ Public Class FactureHoyClass
         Dim _usuarioPAC As String = Trim(user)
         Dim _contraPAC As String = Trim(pass)
         Dim service_ As Integer = service
-        ' Declared Object so the test and production proxies, which return different types, can
-        ' share the checks below. isError, message and xml are resolved at run time.
+        ' Declared Object so the test and production proxies share the checks below. isError,
+        ' message and xml are resolved at run time.
         Dim TimbradoCFDIV32 As Object
         Dim Exitosos As Integer = 0
         Dim ErrorFacture As Integer = 0
