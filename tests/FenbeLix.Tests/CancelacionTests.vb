@@ -8,15 +8,7 @@ Imports System.Xml.Xsl
 Public Class CancelacionTests
 
     ''' <summary>Los avisos del programa van a una pantalla propia, para no cerrar los de otros proyectos de pruebas.</summary>
-    Private Shared ReadOnly Pantalla As Process = PantallaPropia(":72")
-
-    Private Shared Function PantallaPropia(nombre As String) As Process
-        Dim servidor As Process = Process.Start(New ProcessStartInfo("Xvfb", nombre & " -nolock -nolisten tcp") With {.UseShellExecute = False})
-        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() servidor.Kill()
-        Environment.SetEnvironmentVariable("DISPLAY", nombre)
-        Threading.Thread.Sleep(1000)
-        Return servidor
-    End Function
+    Private Shared ReadOnly Pantalla As Process = PantallaPropia.Inicia(":72")
 
     Private Shared ReadOnly Raiz As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", ".."))
     Private Shared ReadOnly Programa As String = Path.Combine(Raiz, "007_FenbeLix", "src", "bin", "Debug")

@@ -16,15 +16,7 @@ Imports System.Xml.Xsl
 ''' </summary>
 Friend Module Programa
     ''' <summary>The program's dialogs go to a display of their own, so that other test projects' dialogs are not closed here.</summary>
-    Private ReadOnly Pantalla As Process = PantallaPropia(":73")
-
-    Private Function PantallaPropia(nombre As String) As Process
-        Dim servidor As Process = Process.Start(New ProcessStartInfo("Xvfb", nombre & " -nolock -nolisten tcp") With {.UseShellExecute = False})
-        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() servidor.Kill()
-        Environment.SetEnvironmentVariable("DISPLAY", nombre)
-        Threading.Thread.Sleep(1000)
-        Return servidor
-    End Function
+    Private ReadOnly Pantalla As Process = PantallaPropia.Inicia(":73")
 
     Private ReadOnly Raiz As String = Path.GetFullPath(Path.Combine(AppContext.BaseDirectory, "..", "..", "..", ".."))
     Private ReadOnly Salida As String = Path.Combine(Raiz, "005_PrivaVia", "src", "bin", New DirectoryInfo(AppContext.BaseDirectory.TrimEnd("/"c, "\"c)).Name)
