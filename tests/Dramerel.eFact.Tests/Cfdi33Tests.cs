@@ -35,6 +35,29 @@ namespace Dramerel.eFact.Tests
         }
 
         [Fact]
+        public void UnaFactura33SoloConIvaSeCargaYSeGuardaSinRetenciones()
+        {
+            var c = new Comprobante { Serie = "A", Folio = "3", Fecha = new DateTime(2021, 5, 14, 9, 0, 0), FormaPago = "01", SubTotal = 100.00m, Moneda = "MXN", Total = 116.00m, TipoDeComprobante = "I", MetodoPago = "PUE", LugarExpedicion = "64000" };
+            c.Emisor = new ComprobanteEmisor { Rfc = "EKU9003173C9", Nombre = "ESCUELA KEMPER URGATE", RegimenFiscal = "601" };
+            c.Receptor = new ComprobanteReceptor { Rfc = "XAXX010101000", UsoCFDI = "G03" };
+            c.Conceptos.Add(new ComprobanteConcepto { ClaveProdServ = "31161500", Cantidad = 1, ClaveUnidad = "H87", Descripcion = "Tornillo", ValorUnitario = 100.00m, Importe = 100.00m,
+                Impuestos = new ComprobanteConceptoImpuestos { Traslados = new List<ComprobanteConceptoImpuestosTraslado> { new ComprobanteConceptoImpuestosTraslado { Base = 100.00m, Impuesto = "002", TipoFactor = "Tasa", TasaOCuota = "0.160000", Importe = 16.00m, ImporteSpecified = true } } } });
+            c.Impuestos.Traslados = new List<ComprobanteImpuestosTraslado> { new ComprobanteImpuestosTraslado { Impuesto = "002", TipoFactor = "Tasa", TasaOCuota = "0.160000", Importe = 16.00m } };
+            c.Impuestos.TotalImpuestosTrasladados = 16.00m;
+            c.Impuestos.TotalImpuestosTrasladadosSpecified = true;
+            string archivo = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".xml");
+            c.GuardarArchivo(archivo, false);
+
+            var cargado = Comprobante.CargarArchivo(archivo);
+            cargado.GuardarArchivo(archivo, false);
+            string xml = File.ReadAllText(archivo);
+            File.Delete(archivo);
+            Assert.DoesNotContain("Retenciones", xml);
+            Assert.Equal(2, System.Text.RegularExpressions.Regex.Matches(xml, "<cfdi:Traslado ").Count);
+            Assert.Equal(c.CadenaOriginal, cargado.CadenaOriginal);
+        }
+
+        [Fact]
         public void UnCfdi32SeCargaConElApiAnterior()
         {
             string dir = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString());
@@ -50,6 +73,7 @@ namespace Dramerel.eFact.Tests
             Assert.Equal("||3.2|2016-02-01T10:00:00|ingreso|PAGO EN UNA SOLA EXHIBICION|100.00|116.00|01|MONTERREY|EKU9003173C9|ESCUELA KEMPER URGATE|601|XAXX010101000|1|PZA|Tornillo|100.00|100.00|IVA|16.00|16.00|16.00||", c.CadenaOriginal);
             Assert.Equal("||1.0|AD662D33-6934-459C-A128-BDF0393E0F44|2016-02-01T10:01:00|abc|20001000000100005761||", SDK.CFDI.TimbreFiscalDigital.Deserialize(c).CadenaOriginalTimbreFiscalDigital);
             c.GuardarArchivo(Path.Combine(dir, "a1b.xml"), true);
+            Assert.DoesNotContain("Retenciones", File.ReadAllText(Path.Combine(dir, "a1b.xml")));
             Assert.Equal(c.CadenaOriginal, SDK.CFDI.Comprobante.CargarArchivo(Path.Combine(dir, "a1b.xml")).CadenaOriginal);
             SDK.eFact.GenerarQC(c, Path.Combine(dir, "a1.BMP"), (SDK.FormatoQR)2);
             Assert.True(new FileInfo(Path.Combine(dir, "a1.BMP")).Length > 1000);

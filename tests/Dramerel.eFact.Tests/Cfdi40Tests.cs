@@ -24,10 +24,10 @@ namespace Dramerel.eFact.Tests
             foreach (var (desc, importe) in new[] { ("Tornillo", 100.00m), ("Tuerca", 200.00m) })
             {
                 var con = new ComprobanteConcepto { ClaveProdServ = "31161500", Cantidad = 1, ClaveUnidad = "H87", Descripcion = desc, ValorUnitario = importe, Importe = importe, ObjetoImp = "02" };
-                con.Impuestos = new ComprobanteConceptoImpuestos { Traslados = new List<ComprobanteConceptoImpuestosTraslado> { new ComprobanteConceptoImpuestosTraslado { Base = importe, Impuesto = "002", TipoFactor = "Tasa", TasaOCuota = "0.160000", TasaOCuotaSpecified = true, Importe = importe * 0.16m, ImporteSpecified = true } } };
+                con.Impuestos = new ComprobanteConceptoImpuestos { Traslados = new List<ComprobanteConceptoImpuestosTraslado> { new ComprobanteConceptoImpuestosTraslado { Base = importe, Impuesto = "002", TipoFactor = "Tasa", TasaOCuota = "0.160000", Importe = importe * 0.16m, ImporteSpecified = true } } };
                 c.AgregarConcepto(con);
             }
-            c.Impuestos.Traslados.Add(new ComprobanteImpuestosTraslado { Base = 300.00m, Impuesto = "002", TipoFactor = "Tasa", TasaOCuota = "0.160000", TasaOCuotaSpecified = true, Importe = 48.00m, ImporteSpecified = true });
+            c.Impuestos.Traslados.Add(new ComprobanteImpuestosTraslado { Base = 300.00m, Impuesto = "002", TipoFactor = "Tasa", TasaOCuota = "0.160000", Importe = 48.00m });
             c.CalculaTotalImpuestosTrasladados();
             return c;
         }
@@ -38,6 +38,8 @@ namespace Dramerel.eFact.Tests
             var sellado = E4.FirmarComprobante(Csd(), Nuevo());
             string archivo = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".xml");
             sellado.GuardarArchivo(archivo, false);
+            // Cada traslado, de concepto y del comprobante, lleva la tasa y el importe asignados.
+            Assert.Equal(3, System.Text.RegularExpressions.Regex.Matches(File.ReadAllText(archivo), "<cfdi:Traslado [^>]*TasaOCuota=\"0.160000\" Importe=\"").Count);
 
             var cargado = Comprobante.CargarArchivo(archivo);
             File.Delete(archivo);

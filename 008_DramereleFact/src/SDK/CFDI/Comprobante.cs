@@ -92,8 +92,14 @@ namespace Dramerel.eFact.SDK.CFDI {
             documento.LoadXml(xml);
             if (documento.DocumentElement.GetAttribute("version") != "3.2")
                 throw new System.Exception("La version de archivo a cargar es diferente a la esperada: CFDI 3.2.");
-            using (System.IO.StringReader reader = new System.IO.StringReader(xml))
-                return (Comprobante)Serializer.Deserialize(XmlReader.Create(reader));
+            using (System.IO.StringReader reader = new System.IO.StringReader(xml)) {
+                Comprobante comprobante = (Comprobante)Serializer.Deserialize(XmlReader.Create(reader));
+                if (comprobante.Impuestos != null) {
+                    comprobante.Impuestos.Retenciones = SDK3.CFDI.Comprobante.NuloSiVacia(comprobante.Impuestos.Retenciones);
+                    comprobante.Impuestos.Traslados = SDK3.CFDI.Comprobante.NuloSiVacia(comprobante.Impuestos.Traslados);
+                }
+                return comprobante;
+            }
         }
     }
 

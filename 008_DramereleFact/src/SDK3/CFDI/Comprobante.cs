@@ -115,12 +115,25 @@ namespace Dramerel.eFact.SDK3.CFDI {
         public static Comprobante Deserialize(string xml) {
             using (System.IO.StringReader reader = new System.IO.StringReader(xml)) {
                 Comprobante comprobante = (Comprobante)Serializer.Deserialize(XmlReader.Create(reader));
+                foreach (ComprobanteConcepto concepto in comprobante.Conceptos) {
+                    if (concepto.Impuestos == null) continue;
+                    concepto.Impuestos.Traslados = NuloSiVacia(concepto.Impuestos.Traslados);
+                    concepto.Impuestos.Retenciones = NuloSiVacia(concepto.Impuestos.Retenciones);
+                    if (concepto.Impuestos.Traslados == null && concepto.Impuestos.Retenciones == null) concepto.Impuestos = null;
+                }
                 if (comprobante.Impuestos != null) {
                     if (xml.Contains("TotalImpuestosTrasladados")) comprobante.Impuestos.TotalImpuestosTrasladadosSpecified = true;
                     if (xml.Contains("TotalImpuestosRetenidos")) comprobante.Impuestos.TotalImpuestosRetenidosSpecified = true;
+                    comprobante.Impuestos.Retenciones = NuloSiVacia(comprobante.Impuestos.Retenciones);
+                    comprobante.Impuestos.Traslados = NuloSiVacia(comprobante.Impuestos.Traslados);
                 }
                 return comprobante;
             }
+        }
+
+        /// <summary>El serializador deja vacías las listas cuyo nodo no viene; vacías se escribirían como nodos sin hijos.</summary>
+        internal static List<T> NuloSiVacia<T>(List<T> lista) {
+            return lista == null || lista.Count == 0 ? null : lista;
         }
 
         /// <summary>Guarda el comprobante en un archivo (UTF-8).</summary>

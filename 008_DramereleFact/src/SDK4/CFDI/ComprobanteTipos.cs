@@ -70,7 +70,6 @@ namespace Dramerel.eFact.SDK4.CFDI {
         [XmlAttribute] public string Impuesto { get; set; }
         [XmlAttribute] public string TipoFactor { get; set; }
         [XmlAttribute] public string TasaOCuota { get; set; }
-        [XmlIgnore] public bool TasaOCuotaSpecified { get; set; }
         [XmlAttribute] public decimal Importe { get; set; }
         [XmlIgnore] public bool ImporteSpecified { get; set; }
     }
@@ -115,12 +114,15 @@ namespace Dramerel.eFact.SDK4.CFDI {
 
     [System.Xml.Serialization.XmlTypeAttribute(AnonymousType=true, Namespace="http://www.sat.gob.mx/cfd/4")]
     public class ComprobanteImpuestosTraslado {
+        private string tasaOCuota;
+        private decimal importe;
         [XmlAttribute] public decimal Base { get; set; }
         [XmlAttribute] public string Impuesto { get; set; }
         [XmlAttribute] public string TipoFactor { get; set; }
-        [XmlAttribute] public string TasaOCuota { get; set; }
+        // La tasa y el importe asignados se escriben; un tipo Exento no los asigna.
+        [XmlAttribute] public string TasaOCuota { get { return tasaOCuota; } set { tasaOCuota = value; TasaOCuotaSpecified = value != null; } }
         [XmlIgnore] public bool TasaOCuotaSpecified { get; set; }
-        [XmlAttribute] public decimal Importe { get; set; }
+        [XmlAttribute] public decimal Importe { get { return importe; } set { importe = value; ImporteSpecified = true; } }
         [XmlIgnore] public bool ImporteSpecified { get; set; }
     }
 
