@@ -125,7 +125,8 @@ namespace ServicesStandIn
             var pub = c.GetRSAPublicKey();
             if (pub == null || sig.Length * 8 != pub.KeySize) { err = "302 - Sello mal formado o inválido. Su longitud no corresponde a la llave del certificado."; return null; }
             string cadena = CadenaOriginal(d, ver);
-            if (cadena != null && !VerifySeal(pub, cadena, sig, ver)) { err = "302 - Sello mal formado o inválido. No corresponde a la cadena original del comprobante."; return null; }
+            if (cadena == null) { err = "302 - Sello mal formado o inválido. No hay cadena original para la versión " + ver + "."; return null; }
+            if (!VerifySeal(pub, cadena, sig, ver)) { err = "302 - Sello mal formado o inválido. No corresponde a la cadena original del comprobante."; return null; }
 
             lock (gate)
             {
@@ -236,8 +237,6 @@ namespace ServicesStandIn
             catch (XmlException) { return null; }
         }
 
-        public static Stamp ByTrackId(string id) { lock (gate) return byUuid.Values.FirstOrDefault(s => s.TrackId == id?.Trim()); }
-
         /// <summary>Cancels one UUID and returns SAT's EstatusUUID: 201 accepted (cancelled, or waiting for the
         /// receiver when it needs acceptance), 202 already cancelled or in process, 203 not the issuer's, 205 unknown.</summary>
         public static string Cancelar(string uuid, string rfcEmisor)
@@ -272,10 +271,21 @@ namespace ServicesStandIn
             }
         }
 
+        /// <summary>Whether an encrypted PKCS#8 key (DER, Base64) opens with its password and is the certificate's key.</summary>
+        public static bool EsLlaveDe(X509Certificate2 cer, string llave, string contrasena)
+        {
+            try
+            {
+                var k = (Org.BouncyCastle.Crypto.Parameters.RsaKeyParameters)Org.BouncyCastle.Security.PrivateKeyFactory.DecryptKey((contrasena ?? "").ToCharArray(), Convert.FromBase64String(llave ?? ""));
+                return new Org.BouncyCastle.Math.BigInteger(1, cer.GetRSAPublicKey().ExportParameters(false).Modulus).Equals(k.Modulus);
+            }
+            catch (Exception) { return false; }
+        }
+
         public static void SetAcuse(string uuid, string acuse) { lock (gate) { var s = Find(uuid); if (s != null) { s.Acuse = acuse; Save(); } } }
 
         /// <summary>UUIDs a SAT cancellation request names (Folio/@UUID of 2022, or UUID elements), its issuer
-        /// RFC, and whether its XML signature (when it carries one) holds.</summary>
+        /// RFC, and whether it carries an XML signature that holds.</summary>
         public static List<string> LeerSolicitud(XmlDocument d, out string rfc, out bool firmaOk)
         {
             rfc = d.DocumentElement.GetAttribute("RfcEmisor");
@@ -286,12 +296,12 @@ namespace ServicesStandIn
                 if (e.LocalName == "Folio" && e.HasAttribute("UUID")) list.Add(e.GetAttribute("UUID"));
                 if (e.LocalName == "UUID" && e.NamespaceURI != "http://www.w3.org/2000/09/xmldsig#") list.Add(e.InnerText.Trim());
             }
-            firmaOk = true;
+            firmaOk = false;
             var sig = d.GetElementsByTagName("Signature", SignedXml.XmlDsigNamespaceUrl).OfType<XmlElement>().FirstOrDefault();
             if (sig != null)
             {
                 try { var sx = new SignedXml(d); sx.LoadXml(sig); firmaOk = sx.CheckSignature(); }
-                catch (CryptographicException) { firmaOk = false; }
+                catch (CryptographicException) { }
             }
             return list;
         }

@@ -238,11 +238,6 @@ namespace ServicesStandIn
         {
             string status = hits.Count > 0 ? "OK" : "ZERO_RESULTS";
             Func<double, string> num = d => d.ToString("0.0000000", CultureInfo.InvariantCulture);
-            if (r.Path.EndsWith("/json"))
-                return new Resp(200, "application/json; charset=utf-8", "{\"results\":[" + string.Join(",", hits.Select(x =>
-                    "{\"formatted_address\":" + new JavaScriptSerializer().Serialize(Address(x)) + ",\"geometry\":{\"location\":{\"lat\":" + num(x.Lat) + ",\"lng\":" + num(x.Lng) +
-                    "}},\"name\":" + new JavaScriptSerializer().Serialize(x.Name) + ",\"place_id\":\"" + x.PlaceId + "\",\"types\":[\"" + (x.Kind == "place" ? "establishment" : x.Kind) + "\"]}")) +
-                    "],\"status\":\"" + status + "\"}");
             var sb = new StringBuilder("<?xml version=\"1.0\" encoding=\"UTF-8\"?>\n<" + root + ">\n <status>" + status + "</status>\n");
             foreach (var x in hits)
                 sb.Append(" <result>\n  <type>" + (x.Kind == "place" ? "establishment" : x.Kind) + "</type>\n" + (x.Kind == "place" ? "  <name>" + HttpUtility.HtmlEncode(x.Name) + "</name>\n" : "") +

@@ -81,7 +81,7 @@ namespace ServicesStandIn
                 case "cancelaSATPruebas": case "obtieneNumeroCertificadoPAC": case "obtieneFecha": return InvoiceOne(c);
                 case "timbrar": case "timbrarBase64": return SolucionFactible(c);
                 case "cancelarAsincrono": case "getStatusCancelacionAsincrona": return SolucionFactibleCancelacion(c);
-                case "GeneraTimbre": case "GeneraTimbreRec": case "RecuperaTimbreDeTrackId": return AtebTimbrado(c);
+                case "GeneraTimbre": case "GeneraTimbreRec": return AtebTimbrado(c);
                 case "CancelaCFDIs": case "ConsultaRelacionados": case "PeticionesPendientes": case "AceptacionRechazo": case "ConsultaVigencia": return AtebCancelacion(c);
                 case "Consulta": return SatConsulta(c);
                 case "validaCFD": return Result(c, E(Pac.Validar(c.Bytes(0))));
@@ -181,7 +181,8 @@ namespace ServicesStandIn
         // InvoiceOne (Invoice.vb, mx.invoiceone.TimbreCFDI; ASMX, ns http://tempuri.org/, action http://tempuri.org/<op>).
         // ObtenerCFDI(Prueba)/obtenerCFDIconReferencia/recuperaComprobanteXML -> IOAcuseTimbradoCfdi <Xml> stamped CFDI;
         // ObtenerTFD(Prueba) -> <Xml> the TFD alone; cancelaCFDI*/cancelaSAT* (listaUuid <guid>s, or xmlPeticionSAT) ->
-        // IOAcuseCancelacion <Acuse> signed SAT acuse, <Estatus> EnumCancelado name of the first UUID;
+        // IOAcuseCancelacion <Acuse> signed SAT acuse, <Estatus> EnumCancelado name of the first UUID (NoVerificado when
+        // pfxBase64 does not open with contrasenaPfx, CSDEmisorNoCorrespondeRFC when its certificate is not rfcEmisor's);
         // obtieneNumeroCertificadoPAC, obtieneFecha -> string. Errors are SOAP faults.
         static Resp InvoiceOne(Call c)
         {
@@ -192,7 +193,17 @@ namespace ServicesStandIn
             {
                 string rfc = c.Arg("rfcEmisor"); bool firma = true; List<string> uuids;
                 if (c.Name.StartsWith("cancelaSAT")) uuids = Pac.LeerSolicitud(Pac.Load(c.Arg("xmlPeticionSAT")), out rfc, out firma);
-                else uuids = c.Op.ChildNodes.OfType<XmlElement>().First(e => e.LocalName == "listaUuid").ChildNodes.OfType<XmlElement>().Select(e => e.InnerText.Trim()).ToList();
+                else
+                {
+                    if (c.Arg("pfxBase64") != null)
+                    {
+                        System.Security.Cryptography.X509Certificates.X509Certificate2 pfx;
+                        try { pfx = new System.Security.Cryptography.X509Certificates.X509Certificate2(Convert.FromBase64String(c.Arg("pfxBase64")), c.Arg("contrasenaPfx")); }
+                        catch (Exception) { return Result(c, El("Estatus", "NoVerificado")); }
+                        if (string.IsNullOrEmpty(rfc) || pfx.Subject.IndexOf(rfc.Trim(), StringComparison.OrdinalIgnoreCase) < 0) return Result(c, El("Estatus", "CSDEmisorNoCorrespondeRFC"));
+                    }
+                    uuids = c.Op.ChildNodes.OfType<XmlElement>().First(e => e.LocalName == "listaUuid").ChildNodes.OfType<XmlElement>().Select(e => e.InnerText.Trim()).ToList();
+                }
                 if (!firma) return Result(c, El("Estatus", "SelloDelEmisorInvalido"));
                 List<KeyValuePair<string, string>> codes;
                 string acuse = Pac.CancelarVarios(uuids, rfc, out codes);
@@ -229,7 +240,8 @@ namespace ServicesStandIn
         // Solución Factible cancelación (FenbeLix Form1.vb; ns http://ws.cfdi.solucionfactible.com, action urn:<op>).
         // cancelarAsincrono(usuario, password, uuid "UUID|motivo|folioSustitucion", rfcEmisor, emailRespuesta, derCertCSD,
         // derKeyCSD, contrasenaCSD, properties) -> <ns:return> CancelacionAsincronoResponse (<ns>/xsd: mensaje, status):
-        // 200 for a stamped UUID of that issuer (the transactionId is the UUID), else 202/203/205 or 401.
+        // 200 for a stamped UUID of that issuer (the transactionId is the UUID), else 202/203/205, 305 (certificate),
+        // 306 (the key does not open with contrasenaCSD or is not the certificate's) or 401.
         // getStatusCancelacionAsincrona(usuario, password, transactionId, properties) -> StatusCancelacionResponse
         // (acuseSat base64, mensaje, status 200 / 205).
         static Resp SolucionFactibleCancelacion(Call c)
@@ -239,13 +251,16 @@ namespace ServicesStandIn
             else if (c.Name == "cancelarAsincrono")
             {
                 string uuid = (c.Arg("uuid") ?? "").Split('|')[0].Trim();
-                string cer = c.Arg("derCertCSD"), code;
-                try { new System.Security.Cryptography.X509Certificates.X509Certificate2(Convert.FromBase64String(cer ?? "")); code = null; }
+                string code;
+                System.Security.Cryptography.X509Certificates.X509Certificate2 cer = null;
+                try { cer = new System.Security.Cryptography.X509Certificates.X509Certificate2(Convert.FromBase64String(c.Arg("derCertCSD") ?? "")); code = null; }
                 catch (Exception) { code = "305"; }
+                if (code == null && !Pac.EsLlaveDe(cer, c.Arg("derKeyCSD"), c.Arg("contrasenaCSD"))) code = "306";
                 code = code ?? Pac.Cancelar(uuid, c.Arg("rfcEmisor"));
                 if (code == "201") Pac.SetAcuse(uuid, Pac.Acuse(c.Arg("rfcEmisor"), new[] { new KeyValuePair<string, string>(uuid.ToUpperInvariant(), "201") }));
                 inner = El(x + "mensaje", code == "201" ? "Solicitud de cancelación recibida. transactionId: " + uuid.ToUpperInvariant()
-                    : code == "202" ? "UUID previamente cancelado" : code == "203" ? "UUID no corresponde al emisor" : code == "305" ? "Certificado CSD inválido" : "UUID no existe")
+                    : code == "202" ? "UUID previamente cancelado" : code == "203" ? "UUID no corresponde al emisor" : code == "305" ? "Certificado CSD inválido"
+                    : code == "306" ? "La llave privada del CSD no abre con su contraseña o no corresponde al certificado" : "UUID no existe")
                     + El(x + "status", code == "201" ? "200" : code);
             }
             else
@@ -260,7 +275,7 @@ namespace ServicesStandIn
         // ATEB timbrado (SDK eFact.cs: PAC.Ateb.Timbrado3.wsTimbrado, CFDIRecupera3.wsTimbradoRec, PAC.Pruebas.Cancelacion-
         // Timbrado; ASMX, any ns, action "<ns>/<op>"). Header in: AuthenticationHeader {UserName, Password}. GeneraTimbre(
         // byte[] CFDI) stamps; GeneraTimbreRec(byte[] CFDI) recovers the stamp of that CFDI (by its TFD UUID or its seal);
-        // RecuperaTimbreDeTrackId(trackId). Result: Response {Timbre: TFD xml} on success, {Error {Codigo, Descripcion}}
+        // Result: Response {Timbre: TFD xml} on success, {Error {Codigo, Descripcion}}
         // otherwise. Header out: ResponseHeader {trackId, RequestDateTime, IPCaller, ClienteId, Estatus (1 ok, 0 error),
         // ID, Detail, Ambiente}, all in the request's ns.
         static Resp AtebTimbrado(Call c)
@@ -270,7 +285,7 @@ namespace ServicesStandIn
             else if (c.Name == "GeneraTimbre") s = Pac.Timbrar(c.Bytes(0), out err);
             else
             {
-                s = c.Name == "GeneraTimbreRec" ? Pac.Recuperar(c.Bytes(0)) : Pac.ByTrackId(c.At(0));
+                s = Pac.Recuperar(c.Bytes(0));
                 if (s == null) err = "404 - No existe un timbre para el comprobante solicitado.";
             }
             string header = "<ResponseHeader xmlns=\"" + c.Ns + "\">" + El("trackId", s?.TrackId ?? Guid.NewGuid().ToString("N")) + El("RequestDateTime", DateTime.Now.ToString("yyyy-MM-ddTHH:mm:ss"))

@@ -40,11 +40,6 @@ namespace ThoughtWorks.QRCode.Codec
             using (var qr = new QRCoder.QRCode(data))
                 return qr.GetGraphic(QRCodeScale, QRCodeForegroundColor, QRCodeBackgroundColor, false);
         }
-
-        public Bitmap Encode(string content)
-        {
-            return Encode(content, Encoding.UTF8);
-        }
     }
 }
 

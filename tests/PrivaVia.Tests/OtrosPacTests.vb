@@ -1,5 +1,6 @@
 Imports System.Security.Cryptography
 Imports System.Security.Cryptography.X509Certificates
+Imports System.Security.Cryptography.Xml
 Imports System.ServiceModel
 Imports System.ServiceModel.Channels
 Imports System.Xml
@@ -188,14 +189,28 @@ Public Class OtrosPacTests
         Assert.DoesNotContain("token.secreto", log)
     End Sub
 
-    ' Detecno's 2025 contract: a stamp is recovered (TFD and acuse de envío) and cancelled with a SAT
-    ' cancellation request; an unknown UUID is neither recovered nor cancelled. The server time answers.
+    ''' <summary>SAT's cancellation request for one UUID, signed with the test CSD as its issuer signs it.</summary>
+    Private Shared Function Solicitud(uuid As String) As String
+        Dim doc As New XmlDocument()
+        doc.LoadXml("<Cancelacion xmlns=""http://cancelacfd.sat.gob.mx"" RfcEmisor=""" & Rfc & """><Folios><Folio UUID=""" & uuid & """ Motivo=""02""/></Folios></Cancelacion>")
+        Dim csd As New X509Certificate2(Path.Combine(AppContext.BaseDirectory, "csd_prueba.pfx"), "12345678a")
+        Dim firma As New SignedXml(doc) With {.SigningKey = csd.GetRSAPrivateKey(), .KeyInfo = New KeyInfo()}
+        firma.KeyInfo.AddClause(New KeyInfoX509Data(csd))
+        Dim referencia As New Reference("")
+        referencia.AddTransform(New XmlDsigEnvelopedSignatureTransform())
+        firma.AddReference(referencia)
+        firma.ComputeSignature()
+        doc.DocumentElement.AppendChild(doc.ImportNode(firma.GetXml(), True))
+        Return doc.OuterXml
+    End Function
+
+    ' Detecno's 2025 contract: a stamp is recovered (TFD and acuse de envío) and cancelled with a signed SAT
+    ' cancellation request; an unknown UUID is neither recovered nor cancelled.
     <Fact>
     Public Sub DetecnoRecuperaYCancela()
         Dim archivo As String = Path.Combine(Carpeta(), "XML", "R1.XML")
         Recibo(archivo, Folio())
         Dim otro As String = Guid.NewGuid().ToString().ToUpper()
-        Dim solicitud As String = "<Cancelacion xmlns=""http://cancelacfd.sat.gob.mx"" RfcEmisor=""" & Rfc & """><Folios><Folio UUID=""{0}"" Motivo=""02""/></Folios></Cancelacion>"
         Using cliente As New Detecno2025.DetecnoPacClient(Enlace, Detecno)
             Dim timbre As Detecno2025.Xml = cliente.TimbrarCfdi(Usuario, Clave, File.ReadAllText(archivo), "1")
             Assert.True(timbre.Success, timbre.ErrDesc)
@@ -205,13 +220,11 @@ Public Class OtrosPacTests
             Assert.False(cliente.RecuperarTfd(Usuario, Clave, "", otro).Success)
             Assert.False(cliente.RecuperarAcuseEnvio(Usuario, Clave, otro).Success)
 
-            Dim cancelado As Detecno2025.Xml = cliente.CancelacionCfdiConXML(Usuario, Clave, Rfc, String.Format(solicitud, timbre.Uuid))
+            Dim cancelado As Detecno2025.Xml = cliente.CancelacionCfdiConXML(Usuario, Clave, Rfc, Solicitud(timbre.Uuid))
             Assert.True(cancelado.Success, cancelado.Msg)
             Assert.Equal("201", cancelado.EstatusCanc)
-            Assert.Equal("205", cliente.CancelacionCfdiConXML(Usuario, Clave, Rfc, String.Format(solicitud, otro)).EstatusCanc)
-            Assert.False(cliente.CancelacionCfdiConXML("", "", Rfc, String.Format(solicitud, otro)).Success)
-
-            Assert.True(DateTime.Parse(cliente.ObtenerHoraServidor().ServerTime) > DateTime.MinValue)
+            Assert.Equal("205", cliente.CancelacionCfdiConXML(Usuario, Clave, Rfc, Solicitud(otro)).EstatusCanc)
+            Assert.False(cliente.CancelacionCfdiConXML("", "", Rfc, Solicitud(otro)).Success)
         End Using
     End Sub
 
