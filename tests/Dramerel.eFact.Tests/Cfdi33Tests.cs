@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using System.Drawing;
 using System.IO;
 using Dramerel.eFact.SDK3.CFDI;
 using Xunit;
@@ -28,8 +27,8 @@ namespace Dramerel.eFact.Tests
             Assert.Equal("||1.1|6F6E4A1B-2C3D-4E5F-8A9B-0C1D2E3F4A5B|2021-05-14T09:01:00|SAT970701NN3|SELLOQRDEPRUEBA12345678|30001000000400002495||", timbre.CadenaOriginalTimbreFiscalDigital);
 
             SDK3.eFact.GenerarQC(cargado, Path.Combine(dir, "n7.BMP"), SDK3.FormatoQR.TagSAT);
-            using (var qr = new Bitmap(Path.Combine(dir, "n7.BMP")))
-                Assert.True(qr.Width > 200 && qr.Width == qr.Height);
+            Assert.Equal("https://verificacfdi.facturaelectronica.sat.gob.mx/default.aspx?&id=6F6E4A1B-2C3D-4E5F-8A9B-0C1D2E3F4A5B&re=EKU9003173C9&rr=XOJI740919U48&tt=1000&fe=12345678",
+                Cfdi40Tests.Qr(Path.Combine(dir, "n7.BMP")));
             Assert.Throws<Exception>(() => SDK4.CFDI.Comprobante.CargarArchivo(Path.Combine(dir, "n7.xml")));
             Directory.Delete(dir, true);
         }
@@ -76,7 +75,7 @@ namespace Dramerel.eFact.Tests
             Assert.DoesNotContain("Retenciones", File.ReadAllText(Path.Combine(dir, "a1b.xml")));
             Assert.Equal(c.CadenaOriginal, SDK.CFDI.Comprobante.CargarArchivo(Path.Combine(dir, "a1b.xml")).CadenaOriginal);
             SDK.eFact.GenerarQC(c, Path.Combine(dir, "a1.BMP"), (SDK.FormatoQR)2);
-            Assert.True(new FileInfo(Path.Combine(dir, "a1.BMP")).Length > 1000);
+            Assert.Equal("?re=EKU9003173C9&rr=XAXX010101000&tt=0000000116.000000&id=AD662D33-6934-459C-A128-BDF0393E0F44", Cfdi40Tests.Qr(Path.Combine(dir, "a1.BMP")));
             Directory.Delete(dir, true);
         }
     }

@@ -14,6 +14,12 @@ namespace Dramerel.eFact.Tests
         internal static string Dato(string nombre) => Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", nombre);
         // Data/csd.cer y csd.key: un CSD sólo de prueba hecho con openssl (número de certificado al estilo del SAT, llave PKCS#8 cifrada).
         internal static CertificadoSelloDigital Csd() => CertificadoSelloDigital.CargarDesdeArchivo(Dato("csd.cer"), Dato("csd.key"), "12345678a");
+        /// <summary>El texto que lleva la imagen QR de un archivo.</summary>
+        internal static string Qr(string archivo)
+        {
+            using (var imagen = new System.Drawing.Bitmap(archivo))
+                return new ZXing.BarcodeReader().Decode(imagen).Text;
+        }
 
         internal static Comprobante Nuevo()
         {
@@ -79,8 +85,8 @@ namespace Dramerel.eFact.Tests
             c.AgregarComplementoTimbre(new TimbreFiscalDigital { UUID = "AD662D33-6934-459C-A128-BDF0393E0F44", FechaTimbrado = new DateTime(2024, 3, 1, 10, 31, 0), RfcProvCertif = "SAT970701NN3", SelloCFD = c.Sello, NoCertificadoSAT = "30001000000400002495", SelloSAT = "X" });
             string archivo = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".png");
             E4.GenerarQC(c, archivo, FormatoQR.PNG);
-            using (var qr = new System.Drawing.Bitmap(archivo))
-                Assert.True(qr.Width >= 200 && qr.Width == qr.Height);
+            Assert.Equal("https://verificacfdi.facturaelectronica.sat.gob.mx/default.aspx?&id=AD662D33-6934-459C-A128-BDF0393E0F44&re=EKU9003173C9&rr=XAXX010101000&tt=348&fe="
+                + c.Sello.Substring(c.Sello.Length - 8), Qr(archivo));
             File.Delete(archivo);
         }
 

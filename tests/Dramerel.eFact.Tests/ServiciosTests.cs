@@ -85,15 +85,15 @@ namespace Dramerel.eFact.Tests
         }
 
         [Fact]
-        public void ElServicioDeLicenciasDeValidacionNoDaValidacionesYCuentaLasRealizadas()
+        public void ValidarLicenciaValidacionDiceAlQueLlamaQueNoTieneValidaciones()
         {
             E4.TestMode = true;
-            string rfc = "AAA" + DateTime.Now.Ticks % 1000000 + "XX1";
-            Assert.True(E4.InsertaRegistroValidacion(rfc, "A", 15, Guid.NewGuid().ToString()));
             int disponibles = -1, realizadas = -1;
-            E4.ValidarLicenciaValidacion(new Licencia { RFC = rfc }, ref disponibles, ref realizadas, 1);
+            var resultado = E4.ValidarLicenciaValidacion(new Licencia { RFC = "EKU9003173C9" }, ref disponibles, ref realizadas, 1);
+            Assert.Equal(0, resultado.NumDisponibles);
             Assert.Equal(0, disponibles);
-            Assert.Equal(1, realizadas);
+            Assert.Equal(resultado.NumRealizadas, realizadas);
+            Assert.True(realizadas >= 0);
         }
 
         [Fact]

@@ -1,4 +1,3 @@
-Imports System.Data.SqlClient
 Imports System.Diagnostics
 Imports System.Net
 Imports System.Xml
@@ -47,32 +46,10 @@ Public Class CancelacionTests
 
     ''' <summary>La empresa y sus datos de PAC; las contraseñas se guardan cifradas, como el programa las lee.</summary>
     Private Shared Sub Empresa(numero As Integer, pac As String, prueba As String, carpeta As String)
-        Using cn As New SqlConnection("Data Source=127.0.0.1;Initial Catalog=NOMINA_CFDI;User Id=sa;Password=Apsi2013;")
-            cn.Open()
-            For Each sql As String In {"DELETE FROM dbo.Parametros_Empresas WHERE Empresa = @e", "DELETE FROM dbo.empresas WHERE empresa = @e",
-                    "INSERT INTO dbo.empresas (empresa, nombre, rfc_empresa) VALUES (@e, 'EMPRESA DE PRUEBA', @rfc)",
-                    "INSERT INTO dbo.Parametros_Empresas (Empresa, NombrePAC, UsuarioProveedor, ClaveProveedor, TimbradoDePrueba, ArchivoCertificado, ClaveCertificado) VALUES (@e, @pac, 'usuario.prueba', @clave, @prueba, @cer, @csd)"}
-                Using cmd As New SqlCommand(sql, cn)
-                    cmd.Parameters.AddWithValue("@e", numero)
-                    If sql.Contains("@rfc") Then cmd.Parameters.AddWithValue("@rfc", Rfc)
-                    If sql.Contains("@pac") Then
-                        cmd.Parameters.AddWithValue("@pac", pac)
-                        cmd.Parameters.AddWithValue("@clave", Cifrar("Clave.Prueba1"))
-                        cmd.Parameters.AddWithValue("@prueba", prueba)
-                        cmd.Parameters.AddWithValue("@cer", Path.Combine(carpeta, "cfdis.cer"))
-                        cmd.Parameters.AddWithValue("@csd", Cifrar("12345678a"))
-                    End If
-                    cmd.ExecuteNonQuery()
-                End Using
-            Next
-        End Using
+        AltaEmpresa(numero, Nothing, New Dictionary(Of String, Object) From {{"NombrePAC", pac}, {"UsuarioProveedor", "usuario.prueba"},
+            {"ClaveProveedor", Cifrado("<ENCRYPTION_KEY>", "Clave.Prueba1")}, {"TimbradoDePrueba", prueba},
+            {"ArchivoCertificado", Path.Combine(carpeta, "cfdis.cer")}, {"ClaveCertificado", Cifrado("<ENCRYPTION_KEY>", "12345678a")}})
     End Sub
-
-    ' El cifrado del programa (AccesoDisco.EncryptString, Accion 1) con su llave.
-    Private Shared Function Cifrar(texto As String) As String
-        Const llave As String = "<ENCRYPTION_KEY>"
-        Return New String(texto.Select(Function(c, i) Chr((Asc(c) + Asc(llave(i Mod (llave.Length - 1))) - 1) Mod 255 + 1)).ToArray())
-    End Function
 
     ''' <summary>Sella un recibo de nómina 4.0 con el CSD de la carpeta y lo timbra en el stand-in de Solución Factible; da su UUID.</summary>
     Private Shared Function Timbrar(carpeta As String) As String

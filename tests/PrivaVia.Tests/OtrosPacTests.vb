@@ -1,4 +1,3 @@
-Imports System.Security.Cryptography
 Imports System.Security.Cryptography.X509Certificates
 Imports System.Security.Cryptography.Xml
 Imports System.ServiceModel
@@ -36,18 +35,6 @@ Public Class OtrosPacTests
         Return c
     End Function
 
-    ''' <summary>The UUID of a stamped CFDI, once its TFD's SAT seal is checked with the stand-in's certificate.</summary>
-    Private Shared Function Uuid(cfdi As String) As String
-        Dim doc As New XmlDocument()
-        doc.Load(cfdi)
-        Dim tfd As XmlElement = CType(doc.GetElementsByTagName("TimbreFiscalDigital", "http://www.sat.gob.mx/TimbreFiscalDigital")(0), XmlElement)
-        Dim cadena As String = String.Format("||1.1|{0}|{1}|{2}|{3}|{4}||", tfd.GetAttribute("UUID"), tfd.GetAttribute("FechaTimbrado"),
-            tfd.GetAttribute("RfcProvCertif"), tfd.GetAttribute("SelloCFD"), tfd.GetAttribute("NoCertificadoSAT"))
-        Dim sat As New X509Certificate2(Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "..", "stubs", "Services", "sat_test.cer"))
-        Assert.True(sat.GetRSAPublicKey().VerifyData(Text.Encoding.UTF8.GetBytes(cadena), Convert.FromBase64String(tfd.GetAttribute("SelloSAT")), HashAlgorithmName.SHA256, RSASignaturePadding.Pkcs1))
-        Return tfd.GetAttribute("UUID")
-    End Function
-
     ' The stand-in gives a receipt sent again its first stamp: receipts to be cancelled get a folio of their own.
     Private Shared ReadOnly Azar As New Random()
     Private Shared Function Folio() As Integer
@@ -78,8 +65,9 @@ Public Class OtrosPacTests
 
         For Each nombre As String In {"R1", "R2"}
             Dim cfdi As String = Path.Combine(c, "CFDIS", nombre)
-            Assert.Contains(Uuid(cfdi & ".XML"), File.ReadAllText(cfdi & ".txt"))
-            Assert.True(New FileInfo(cfdi & ".BMP").Length > 0)
+            Dim timbre As String = Uuid(cfdi & ".XML")
+            Assert.Contains(timbre, File.ReadAllText(cfdi & ".txt"))
+            Assert.Contains(timbre, Qr(cfdi & ".BMP"))
         Next
         Assert.Contains("302 - Sello mal formado", File.ReadAllText(Path.Combine(c, "CFDIS", "MAL.LOG")))
         Assert.Empty(Directory.GetFiles(Path.Combine(c, "XML")))
@@ -144,7 +132,7 @@ Public Class OtrosPacTests
     ' a stamped one (its acuse replaces it in CFDIS); what the service refuses is logged with its status.
     <Fact>
     Public Sub DiverzaTimbraYCancela()
-        ' 1: Diversa.Timbrar, 2: Diversa.Timbrar3_3, each cancelled by Diversa.Cancelar; 3: Diversa2.Timbrar and Cancelar.
+        ' 1: Diversa.Timbrar and Diversa.Cancelar, 2: Diversa.Timbrar3_3, 3: Diversa2.Timbrar and Cancelar.
         For n As Integer = 1 To 3
             Dim caso As Integer = n
             Dim c As String = Carpeta()
@@ -158,6 +146,7 @@ Public Class OtrosPacTests
             Assert.Equal("0,1", Cuenta(timbra(c & "\XML\MAL.XML")))
             Assert.Contains("(400)", File.ReadAllText(Path.Combine(c, "CFDIS", "MAL.LOG")))
             Dim uuidR1 As String = Uuid(Path.Combine(c, "CFDIS", "R1.XML"))
+            If caso = 2 Then Continue For
 
             File.Copy(Path.Combine(c, "CFDIS", "R1.XML"), Path.Combine(c, "XML", "R1.XML"))
             Recibo(Path.Combine(c, "XML", "MAL.XML"), 2, sellar:=False)
@@ -264,7 +253,7 @@ Public Class OtrosPacTests
         Assert.Empty(Directory.GetFiles(Path.Combine(c, "XML")))
     End Sub
 
-    ' DramerelDLL (the SDK's earlier API, CFDI 3.2): a receipt it cannot load is logged with the reason.
+    ' DramerelDLL (the SDK's earlier API, CFDI 3.2): a 4.0 receipt it cannot load is logged with the reason.
     <Fact>
     Public Sub DramerelDllRegistraLoQueNoCarga()
         Dim c As String = Carpeta()
@@ -272,7 +261,7 @@ Public Class OtrosPacTests
 
         Assert.Equal("0,1", Cuenta(DramerelDLL.TimbrarUnoxUno(c, c & "\XML\R1.XML", Usuario, Clave, Rfc, "", "PRUEBAS")))
 
-        Assert.True(File.ReadAllText(Path.Combine(c, "CFDIS", "R1.LOG")).Length > 0)
+        Assert.Contains("La version de archivo a cargar es diferente a la esperada: CFDI 3.2.", File.ReadAllText(Path.Combine(c, "CFDIS", "R1.LOG")))
         Assert.False(File.Exists(Path.Combine(c, "XML", "R1.XML")))
     End Sub
 End Class

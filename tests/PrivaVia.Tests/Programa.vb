@@ -1,4 +1,3 @@
-Imports System.Data.SqlClient
 Imports System.Diagnostics
 Imports System.Runtime.InteropServices
 Imports System.Security.Cryptography
@@ -36,40 +35,29 @@ Friend Module Programa
 
     ''' <summary>The company's row and its PAC settings; the PAC password is stored ciphered, as the program reads it.</summary>
     Friend Sub Empresa(numero As Integer, pac As String, prueba As String, carpeta As String)
-        Using cn As New SqlConnection("Data Source=127.0.0.1;Initial Catalog=NOMINA_CFDI;User Id=sa;Password=Apsi2013;")
-            cn.Open()
-            Try
-                Using cmd As New SqlCommand("SELECT COUNT(*) FROM dbo.Parametros_Empresas", cn)
-                    cmd.ExecuteScalar()
-                End Using
-            Catch ex As SqlException
-                ' The part's tables, where the database does not have them yet.
-                Using cmd As New SqlCommand(File.ReadAllText(Path.Combine(Raiz, "005_PrivaVia", "src", "Database", "PrivaVia.sql")), cn)
-                    cmd.ExecuteNonQuery()
-                End Using
-            End Try
-            For Each sql As String In {"DELETE FROM dbo.Parametros_Empresas WHERE Empresa = @e", "DELETE FROM dbo.empresas WHERE empresa = @e",
-                    "INSERT INTO dbo.empresas (empresa, nombre, rfc_empresa, registro_patronal) VALUES (@e, 'EMPRESA DE PRUEBA', 'EKU9003173C9', @rp)",
-                    "INSERT INTO dbo.Parametros_Empresas (Empresa, NombrePAC, UsuarioProveedor, ClaveProveedor, TimbradoDePrueba, RutaCFDIS) VALUES (@e, @pac, 'usuario.prueba', @c, @p, @r)"}
-                Using cmd As New SqlCommand(sql, cn)
-                    cmd.Parameters.AddWithValue("@e", numero)
-                    If sql.Contains("@rp") Then cmd.Parameters.AddWithValue("@rp", RegistroPatronal)
-                    If sql.Contains("@pac") Then
-                        cmd.Parameters.AddWithValue("@pac", pac)
-                        cmd.Parameters.AddWithValue("@c", Cifrar("clave.prueba"))
-                        cmd.Parameters.AddWithValue("@p", prueba)
-                        cmd.Parameters.AddWithValue("@r", Path.GetFullPath(Path.Combine(carpeta, "..", "..", "..")) & Path.DirectorySeparatorChar)
-                    End If
-                    cmd.ExecuteNonQuery()
-                End Using
-            Next
-        End Using
+        AltaEmpresa(numero, RegistroPatronal, New Dictionary(Of String, Object) From {{"NombrePAC", pac}, {"UsuarioProveedor", "usuario.prueba"},
+            {"ClaveProveedor", Cifrado("CLAVE_CIFRADO", "clave.prueba")}, {"TimbradoDePrueba", prueba},
+            {"RutaCFDIS", Path.GetFullPath(Path.Combine(carpeta, "..", "..", "..")) & Path.DirectorySeparatorChar}})
     End Sub
 
-    ' The program's own cipher (AccesoDisco.EncryptString, Accion 1) with its key.
-    Private Function Cifrar(texto As String) As String
-        Const llave As String = "CLAVE_CIFRADO"
-        Return New String(texto.Select(Function(c, i) ChrW((AscW(c) + AscW(llave(i Mod (llave.Length - 1))) - 1) Mod 255 + 1)).ToArray())
+    ''' <summary>The UUID of a stamped CFDI, once its TFD carries the document's seal and the stand-in's SAT key signed it.</summary>
+    Friend Function Uuid(cfdi As String) As String
+        Dim doc As New XmlDocument()
+        doc.Load(cfdi)
+        Dim tfd As XmlElement = CType(doc.GetElementsByTagName("TimbreFiscalDigital", "http://www.sat.gob.mx/TimbreFiscalDigital")(0), XmlElement)
+        Dim cadena As String = String.Format("||1.1|{0}|{1}|{2}|{3}|{4}||", tfd.GetAttribute("UUID"), tfd.GetAttribute("FechaTimbrado"),
+            tfd.GetAttribute("RfcProvCertif"), tfd.GetAttribute("SelloCFD"), tfd.GetAttribute("NoCertificadoSAT"))
+        Dim sat As New X509Certificate2(Path.Combine(Raiz, "stubs", "Services", "sat_test.cer"))
+        Assert.True(sat.GetRSAPublicKey().VerifyData(Text.Encoding.UTF8.GetBytes(cadena), Convert.FromBase64String(tfd.GetAttribute("SelloSAT")), HashAlgorithmName.SHA256, RSASignaturePadding.Pkcs1))
+        Assert.Equal(doc.DocumentElement.GetAttribute("Sello"), tfd.GetAttribute("SelloCFD"))
+        Return tfd.GetAttribute("UUID")
+    End Function
+
+    ''' <summary>The text of a QR image the program wrote.</summary>
+    Friend Function Qr(imagen As String) As String
+        Using bmp As New Drawing.Bitmap(imagen)
+            Return New ZXing.BarcodeReader().Decode(bmp).Text
+        End Using
     End Function
 
     ''' <summary>A CFDI 4.0 payroll receipt sealed with the test CSD (or left with an empty seal).</summary>

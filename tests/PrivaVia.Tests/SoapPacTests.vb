@@ -1,6 +1,4 @@
 Imports System.Data.SqlClient
-Imports System.Security.Cryptography
-Imports System.Security.Cryptography.X509Certificates
 Imports System.Xml
 
 ''' <summary>PrivaVia.exe stamping through the SOAP PACs (FACTURE HOY, INVOICE ONE, SIISARH SF), run as its users run it.</summary>
@@ -37,18 +35,10 @@ Public Class SoapPacTests
 
         Ejecutar(carpeta, numero, "PRODUCCION")
 
-        Dim sat As New X509Certificate2(Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "..", "stubs", "Services", "sat_test.cer"))
         Dim uuids As New List(Of String)
         For Each nombre As String In {"R1", "R2"}
-            Dim doc As New XmlDocument()
-            doc.Load(Path.Combine(carpeta, "CFDIS", nombre & ".XML"))
-            Dim tfd As XmlElement = CType(doc.GetElementsByTagName("TimbreFiscalDigital", "http://www.sat.gob.mx/TimbreFiscalDigital")(0), XmlElement)
-            Dim cadena As String = String.Format("||1.1|{0}|{1}|{2}|{3}|{4}||", tfd.GetAttribute("UUID"), tfd.GetAttribute("FechaTimbrado"),
-                tfd.GetAttribute("RfcProvCertif"), tfd.GetAttribute("SelloCFD"), tfd.GetAttribute("NoCertificadoSAT"))
-            Assert.True(sat.GetRSAPublicKey().VerifyData(Text.Encoding.UTF8.GetBytes(cadena), Convert.FromBase64String(tfd.GetAttribute("SelloSAT")), HashAlgorithmName.SHA256, RSASignaturePadding.Pkcs1))
-            Assert.Equal(doc.DocumentElement.GetAttribute("Sello"), tfd.GetAttribute("SelloCFD"))
-            Assert.True(New FileInfo(Path.Combine(carpeta, "CFDIS", nombre & ".BMP")).Length > 0)
-            uuids.Add(tfd.GetAttribute("UUID"))
+            uuids.Add(Uuid(Path.Combine(carpeta, "CFDIS", nombre & ".XML")))
+            Assert.Contains(uuids.Last(), Qr(Path.Combine(carpeta, "CFDIS", nombre & ".BMP")))
         Next
         Assert.NotEqual(uuids(0), uuids(1))
         Assert.Empty(Directory.GetFiles(Path.Combine(carpeta, "XML")))

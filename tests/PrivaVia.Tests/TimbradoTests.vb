@@ -1,6 +1,3 @@
-Imports System.Security.Cryptography
-Imports System.Security.Cryptography.X509Certificates
-Imports System.Xml
 
 ''' <summary>PrivaVia.exe stamping a folder of payroll receipts, run as its users run it.</summary>
 Public Class TimbradoTests
@@ -15,17 +12,11 @@ Public Class TimbradoTests
 
         Assert.True(Ejecutar(carpeta, numero, "PRUEBAS") >= 1)
 
-        Dim sat As New X509Certificate2(Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "..", "stubs", "Services", "sat_test.cer"))
         For Each nombre As String In {"R1", "R2"}
             Dim cfdi As String = Path.Combine(carpeta, "CFDIS", nombre)
-            Dim doc As New XmlDocument()
-            doc.Load(cfdi & ".XML")
-            Dim tfd As XmlElement = CType(doc.GetElementsByTagName("tfd:TimbreFiscalDigital")(0), XmlElement)
-            Dim cadena As String = String.Format("||1.1|{0}|{1}|{2}|{3}|{4}||", tfd.GetAttribute("UUID"), tfd.GetAttribute("FechaTimbrado"),
-                tfd.GetAttribute("RfcProvCertif"), tfd.GetAttribute("SelloCFD"), tfd.GetAttribute("NoCertificadoSAT"))
-            Assert.True(sat.GetRSAPublicKey().VerifyData(Text.Encoding.UTF8.GetBytes(cadena), Convert.FromBase64String(tfd.GetAttribute("SelloSAT")), HashAlgorithmName.SHA256, RSASignaturePadding.Pkcs1))
-            Assert.Contains(tfd.GetAttribute("UUID"), File.ReadAllText(cfdi & ".txt"))
-            Assert.True(New FileInfo(cfdi & ".BMP").Length > 0)
+            Dim timbre As String = Uuid(cfdi & ".XML")
+            Assert.Contains(timbre, File.ReadAllText(cfdi & ".txt"))
+            Assert.Contains(timbre, Qr(cfdi & ".BMP"))
         Next
         Assert.Empty(Directory.GetFiles(Path.Combine(carpeta, "XML")))
         Assert.True(File.Exists(Marcador(carpeta)))

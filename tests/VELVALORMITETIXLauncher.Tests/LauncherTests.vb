@@ -4,45 +4,32 @@ Public Class LauncherTests
 
     Const Refusal As String = "Por favor, seleccione al menos una empresa y un año para visualizar información."
 
-    ' Job 1: config.ini, script v1.0 and Qlik's cnx.cfg.
+    ' Jobs 1, 2 and 4 in one run: config.ini, script v1.0 and Qlik's cnx.cfg; companies without coordinates
+    ' found by Places text search, or else by Geocoding of their address (no place id then), through the
+    ' Google stand-in named in config.ini; Qlik Sense Desktop started, loading through that connection.
     <Fact>
-    Public Sub Job1_RunsScriptAndWritesQlikConnection()
-        ResetDatabase({"1|Ferretería Norte|Av. Juárez 10|Centro|Monterrey"}, {1, 2023, 3})
+    Public Sub Jobs1_2_4_ScriptQlikConnectionGeocodingAndQlikSense()
+        ResetDatabase({"1|Parque Fundidora|Av. Fundidora 501|Obrera|Monterrey", "2|Ferretería Norte|Hidalgo 2300|Obispado|Monterrey"}, {1, 2023, 2}, {2, 2024, 3})
         Dim home = RunLauncher(qlikInstalled:=True)
-        QlikLog(home)
+        Dim line = QlikLog(home)
 
         Assert.Equal("OLEDB CONNECT TO [Provider=SQLOLEDB.1;Persist Security Info=True;User ID=sa;Password=velvalor;Initial Catalog=VELVALOR;Data Source=127.0.0.1];",
                      File.ReadAllText(Path.Combine(home, "Qlik", "Sense", "Apps", "cnx.cfg")).Trim())
         Assert.Equal(3, CInt(Sql("SELECT COUNT(*) FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = 'empresas' AND LOWER(COLUMN_NAME) IN ('latitud', 'longitud', 'googleplaceid')")))
-        Assert.Equal(3, CInt(Sql("SELECT COUNT(*) FROM qlik_kardex_anual")))
-    End Sub
-
-    ' Job 2: companies without coordinates are found by Places text search, or else by Geocoding
-    ' of their address (no place id then), through the Google stand-in named in config.ini.
-    <Fact>
-    Public Sub Job2_GeocodesCompaniesWithoutCoordinates()
-        ResetDatabase({"1|Parque Fundidora|Av. Fundidora 501|Obrera|Monterrey", "2|Ferretería Norte|Hidalgo 2300|Obispado|Monterrey"})
-        QlikLog(RunLauncher(qlikInstalled:=True))
+        Assert.Equal(5, CInt(Sql("SELECT COUNT(*) FROM qlik_kardex_anual")))
 
         Assert.Equal(25.678612, CDbl(Sql("SELECT latitud FROM empresas WHERE empresa = 1")), 6)
         Assert.Equal(-100.284834, CDbl(Sql("SELECT longitud FROM empresas WHERE empresa = 1")), 6)
         Assert.Equal("ChIJ6261526e32df5c9f429c832", Sql("SELECT googlePlaceId FROM empresas WHERE empresa = 1"))
         Assert.Equal(25.676523, CDbl(Sql("SELECT latitud FROM empresas WHERE empresa = 2")), 6)
         Assert.Equal(-100.342158, CDbl(Sql("SELECT longitud FROM empresas WHERE empresa = 2 AND googlePlaceId IS NULL")), 6)
-    End Sub
-
-    ' Job 4: Qlik Sense Desktop is started and loads through the connection the launcher wrote.
-    <Fact>
-    Public Sub Job4_StartsQlikSenseDesktop()
-        ResetDatabase({}, {1, 2023, 2}, {2, 2024, 3})
-        Dim line = QlikLog(RunLauncher(qlikInstalled:=True))
 
         Assert.Contains("Conexión: 127.0.0.1 / VELVALOR (usuario sa)", line)
         Assert.Contains("5 registros de kardex cargados", line)
     End Sub
 
-    ' Job 3 through frmMain: over 500 000 kardex rows the dialog asks; one company and one year
-    ' filter the data Qlik reads. Qlik is not installed here, so job 4 says so.
+    ' Job 3 through frmMain: over 500 000 kardex rows the dialog asks; the ticked company and year go into
+    ' script v2.0's filters of the data Qlik reads. Qlik is not installed here, so job 4 says so.
     <Fact>
     Public Sub Job3_LargeKardexAsksForCompanyAndYear()
         ResetDatabase({"1|Uno|a|b|c", "2|Dos|a|b|c"}, {1, 2023, 1}, {1, 2024, 1}, {2, 2023, 1}, {2, 2024, 1})
@@ -59,6 +46,8 @@ Public Class LauncherTests
         AppDomain.Unload(domain)
         Assert.Equal(131072, CInt(Sql("SELECT COUNT(*) FROM qlik_kardex_anual")))
         Assert.Equal(0, CInt(Sql("SELECT COUNT(*) FROM qlik_kardex_anual WHERE empresa <> 2 OR ayo_operacion <> 2023")))
+        Assert.Equal(2, CInt(Sql("SELECT SUM(empresa) FROM qlik_empresas")))
+        Assert.Equal(2023, CInt(Sql("SELECT MAX(ayo_operacion) FROM qlik_ayos")))
     End Sub
 
     ' The dialog refuses Siguiente and closing until one company and one year are ticked.
@@ -78,25 +67,6 @@ Public Class LauncherTests
             dialog.Close()
             Assert.False(dialog.Visible)
         End Using
-    End Sub
-
-    ' Siguiente puts the ticked companies and years into script v2.0's <*1*>, <*2*> and <*3*> filters.
-    <Fact>
-    Public Sub Dialog_FiltersScriptByTickedCompaniesAndYears()
-        ResetDatabase({"1|Uno|a|b|c", "2|Dos|a|b|c", "3|Tres|a|b|c"}, {1, 2020, 2}, {2, 2020, 1}, {3, 2020, 3}, {3, 2021, 4})
-        Using driver As New DialogDriver(), dialog As New FrmEmpresaAño With {._dbCnxStr = CnxStr()}
-            dialog.Show()
-            Tick(dialog, "CheckedListBox1", "1 - Uno")
-            Tick(dialog, "CheckedListBox1", "3 - Tres")
-            Tick(dialog, "CheckedListBox2", "2020")
-            Siguiente(dialog)
-            Assert.Empty(driver.Messages)
-            Assert.False(dialog.Visible)
-        End Using
-        Assert.Equal(5, CInt(Sql("SELECT COUNT(*) FROM qlik_kardex_anual")))
-        Assert.Equal(0, CInt(Sql("SELECT COUNT(*) FROM qlik_kardex_anual WHERE empresa = 2 OR ayo_operacion <> 2020")))
-        Assert.Equal(4, CInt(Sql("SELECT SUM(empresa) FROM qlik_empresas")))
-        Assert.Equal(2020, CInt(Sql("SELECT MAX(ayo_operacion) FROM qlik_ayos")))
     End Sub
 
 End Class
