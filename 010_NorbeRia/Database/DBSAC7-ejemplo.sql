@@ -1,5 +1,14 @@
 -- Sample rows for trying the NorbeRia pages by hand: session DEMO, office 01 with series F,
 -- customer C001 and its stamped sale 01-1-1-1-100 (invoice F21), mail through 127.0.0.1:2525.
+-- Loading it again replaces them.
+DELETE FROM SACSesion WHERE SesionId = 'DEMO'
+DELETE FROM SACParam
+DELETE FROM SACOficina WHERE Clave = '01'
+DELETE FROM SACSucursal WHERE Sucursal = '01'
+DELETE FROM SACOficinaSerie WHERE Oficina = '01'
+DELETE FROM SACCliente WHERE Clave = 'C001'
+DELETE FROM SACConsolidaVtaC WHERE Sucursal = '01'
+DELETE FROM SACConsolidaVtaCFD WHERE Sucursal = '01'
 INSERT INTO SACSesion (SesionId, Usuario) VALUES ('DEMO', 'CAJERO1')
 INSERT INTO SACParam (DirectorioFactElectronica, DirectorioFacElectronicaAgeMes, MailServer, MailServerPort, ParamTicket, LlaveMaestra)
     VALUES ('/var/lib/NorbeRia/Archivos', 1, '127.0.0.1', 2525, 0, 0)

@@ -1,17 +1,21 @@
 -- DBSAC7: the tables of the SAC database that the NorbeRia pages read and write,
--- with the columns their code uses. Plain T-SQL, loaded through the SQL Server stand-in.
+-- with the columns their code uses. Plain T-SQL, loaded through the SQL Server stand-in;
+-- loading it again keeps the tables that exist.
 
+IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'sac')
 CREATE TABLE SAC (
     DBVersionFecha varchar(20) NULL
 )
 GO
 
+IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'sacsesion')
 CREATE TABLE SACSesion (
     SesionId varchar(50) NOT NULL PRIMARY KEY,
     Usuario varchar(30) NULL
 )
 GO
 
+IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'sacparam')
 CREATE TABLE SACParam (
     DirectorioFactElectronica varchar(255) NULL,
     DirectorioFacElectronicaAgeMes bit NOT NULL DEFAULT 0,
@@ -22,6 +26,7 @@ CREATE TABLE SACParam (
 )
 GO
 
+IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'sacoficina')
 CREATE TABLE SACOficina (
     Clave varchar(10) NOT NULL PRIMARY KEY,
     LugarExpedicion varchar(100) NULL,
@@ -41,6 +46,7 @@ CREATE TABLE SACOficina (
 )
 GO
 
+IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'sacsucursal')
 CREATE TABLE SACSucursal (
     Sucursal varchar(10) NOT NULL,
     Oficina varchar(10) NOT NULL,
@@ -50,6 +56,7 @@ CREATE TABLE SACSucursal (
 )
 GO
 
+IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'sacoficinaserie')
 CREATE TABLE SACOficinaSerie (
     Oficina varchar(10) NOT NULL,
     Serie varchar(10) NOT NULL,
@@ -108,6 +115,7 @@ CREATE TABLE SACOficinaSerie (
 )
 GO
 
+IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'sacoficinaserief')
 CREATE TABLE SACOficinaSerieF (
     Oficina varchar(10) NOT NULL,
     Serie varchar(10) NULL,
@@ -120,6 +128,7 @@ CREATE TABLE SACOficinaSerieF (
 )
 GO
 
+IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'saccliente')
 CREATE TABLE SACCliente (
     Clave varchar(20) NOT NULL PRIMARY KEY,
     RFC varchar(15) NULL,
@@ -146,6 +155,7 @@ CREATE TABLE SACCliente (
 )
 GO
 
+IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'sacclienterfc')
 CREATE TABLE SACClienteRFC (
     Clave varchar(20) NOT NULL,
     RFC varchar(15) NOT NULL,
@@ -168,6 +178,7 @@ CREATE TABLE SACClienteRFC (
 )
 GO
 
+IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'sacclientee')
 CREATE TABLE SACClienteE (
     Cliente varchar(20) NOT NULL,
     Folio int NOT NULL,
@@ -185,6 +196,7 @@ CREATE TABLE SACClienteE (
 )
 GO
 
+IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'sacerrorsat')
 CREATE TABLE SACErrorSAT (
     Codigo varchar(10) NOT NULL,
     Error varchar(500) NULL,
@@ -192,30 +204,35 @@ CREATE TABLE SACErrorSAT (
 )
 GO
 
+IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'sacmoneda')
 CREATE TABLE SACMoneda (
     Moneda varchar(20) NOT NULL PRIMARY KEY,
     CodigoSAT varchar(5) NULL
 )
 GO
 
+IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'sacunidad')
 CREATE TABLE SACUnidad (
     Nombre varchar(50) NOT NULL PRIMARY KEY,
     CodigoSAT varchar(5) NULL
 )
 GO
 
+IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'sactipousocfdi')
 CREATE TABLE SACTipoUsoCFDI (
     UsoCFDI varchar(5) NOT NULL PRIMARY KEY,
     Nombre varchar(200) NULL
 )
 GO
 
+IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'sacmetodopago')
 CREATE TABLE SACMetodoPago (
     CodigoSAT varchar(5) NOT NULL PRIMARY KEY,
     Nombre varchar(100) NULL
 )
 GO
 
+IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'sacconsolidavtac')
 CREATE TABLE SACConsolidaVtaC (
     Sucursal varchar(10) NOT NULL,
     Caja varchar(10) NOT NULL,
@@ -251,6 +268,7 @@ CREATE TABLE SACConsolidaVtaC (
 )
 GO
 
+IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'sacconsolidavtad')
 CREATE TABLE SACConsolidaVtaD (
     Sucursal varchar(10) NOT NULL,
     Caja varchar(10) NOT NULL,
@@ -272,6 +290,7 @@ CREATE TABLE SACConsolidaVtaD (
 )
 GO
 
+IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'sacconsolidavtacfd')
 CREATE TABLE SACConsolidaVtaCFD (
     Sucursal varchar(10) NOT NULL,
     Caja varchar(10) NOT NULL,
@@ -310,6 +329,7 @@ CREATE TABLE SACConsolidaVtaCFD (
 )
 GO
 
+IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'sacconsolidadevc')
 CREATE TABLE SACConsolidaDevC (
     Sucursal varchar(10) NOT NULL,
     Caja varchar(10) NOT NULL,
@@ -325,6 +345,7 @@ CREATE TABLE SACConsolidaDevC (
 )
 GO
 
+IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'saclogoperacionh')
 CREATE TABLE SACLogOperacionH (
     Sucursal varchar(10) NOT NULL,
     Caja varchar(10) NOT NULL,
@@ -339,6 +360,7 @@ CREATE TABLE SACLogOperacionH (
 )
 GO
 
+IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'sacfactc')
 CREATE TABLE SACFactC (
     Oficina varchar(10) NOT NULL,
     Serie varchar(10) NOT NULL,
@@ -376,6 +398,7 @@ CREATE TABLE SACFactC (
 )
 GO
 
+IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'sacfactd')
 CREATE TABLE SACFactD (
     Oficina varchar(10) NOT NULL,
     Serie varchar(10) NOT NULL,
@@ -403,6 +426,7 @@ CREATE TABLE SACFactD (
 )
 GO
 
+IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'sacfactcfd')
 CREATE TABLE SACFactCFD (
     Oficina varchar(10) NOT NULL,
     Serie varchar(10) NOT NULL,
@@ -427,6 +451,7 @@ CREATE TABLE SACFactCFD (
 )
 GO
 
+IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'sacncreditoc')
 CREATE TABLE SACNCreditoC (
     Sucursal varchar(10) NOT NULL,
     Caja varchar(10) NOT NULL,
@@ -459,6 +484,7 @@ CREATE TABLE SACNCreditoC (
 )
 GO
 
+IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'sacncreditod')
 CREATE TABLE SACNCreditoD (
     Sucursal varchar(10) NOT NULL,
     Caja varchar(10) NOT NULL,
@@ -476,6 +502,7 @@ CREATE TABLE SACNCreditoD (
 )
 GO
 
+IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'sacncreditocfd')
 CREATE TABLE SACNCreditoCFD (
     Sucursal varchar(10) NOT NULL,
     Caja varchar(10) NOT NULL,

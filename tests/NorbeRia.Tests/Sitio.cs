@@ -14,9 +14,8 @@ using Xunit;
 namespace NorbeRia.Tests
 {
     /// <summary>
-    /// The site as served: sets the database server the pages read from the registry, loads the
-    /// DBSAC7 schema when missing, and starts the web host on the site's folder. Needs PostgreSQL
-    /// and the SQL Server stand-in running.
+    /// The site as served: sets the database server the pages read from the registry and starts the
+    /// web host on the site's folder. Needs the SQL Server stand-in running with DBSAC7's tables. Afterwards DBSAC7 holds again only what it held before.
     /// </summary>
     public sealed class Sitio : IDisposable
     {
@@ -25,6 +24,10 @@ namespace NorbeRia.Tests
         public readonly string Carpeta = Path.Combine(Path.GetTempPath(), "NorbeRiaTests-" + Guid.NewGuid().ToString("N")) + "/";
         public readonly HttpClient Http = new HttpClient { Timeout = TimeSpan.FromSeconds(120) };
         readonly Process host;
+        // Each table's key column (office, branch, customer, session) with the keys it held before the tests.
+        readonly List<Tuple<string, string, object[]>> llaves = new List<Tuple<string, string, object[]>>();
+        readonly List<object[]> parametros = new List<object[]>();
+        const string ColumnasParam = "DirectorioFactElectronica, DirectorioFacElectronicaAgeMes, MailServer, MailServerPort, ParamTicket, LlaveMaestra";
 
         public Sitio()
         {
@@ -37,15 +40,11 @@ namespace NorbeRia.Tests
                 dsn.SetValue("Server", "127.0.0.1");
                 dsn.Flush();
             }
-            try { Ejecuta("Select Count(*) From SACSesion"); }
-            catch (SqlException)
-            {
-                string esquema = File.ReadAllText(Path.Combine(raiz, "010_NorbeRia", "Database", "DBSAC7.sql"));
-                foreach (string lote in Regex.Split(esquema, @"^GO\s*$", RegexOptions.Multiline).Where(l => l.Contains("CREATE")))
-                    Ejecuta(lote);
-            }
+            foreach (var columna in Filas("Select TABLE_NAME, COLUMN_NAME From INFORMATION_SCHEMA.COLUMNS Where LOWER(COLUMN_NAME) In ('oficina', 'sucursal', 'clave', 'sesionid')"))
+                llaves.Add(Tuple.Create((string)columna[0], (string)columna[1], Filas("Select Distinct " + columna[1] + " From " + columna[0] + " Where " + columna[1] + " Is Not Null").Select(f => f[0]).ToArray()));
+            parametros.AddRange(Filas("Select " + ColumnasParam + " From SACParam"));
             Ejecuta("Delete From SACParam");
-            Ejecuta("Insert Into SACParam (DirectorioFactElectronica, DirectorioFacElectronicaAgeMes, MailServer, MailServerPort, ParamTicket, LlaveMaestra) Values ('', 1, '', 0, 0, 0)");
+            Ejecuta("Insert Into SACParam (" + ColumnasParam + ") Values ('', 1, '', 0, 0, 0)");
 
             var ajustes = XDocument.Load(Path.Combine(sitio, "Web.config")).Descendants("add");
             Directory.CreateDirectory(ajustes.First(a => (string)a.Attribute("key") == "DirectorioDefault").Attribute("value").Value);
@@ -71,6 +70,18 @@ namespace NorbeRia.Tests
                 for (int i = 0; i < valores.Length; i++) cmd.Parameters.AddWithValue("@p" + i, valores[i]);
                 cmd.ExecuteNonQuery();
             }
+        }
+
+        List<object[]> Filas(string sql)
+        {
+            var filas = new List<object[]>();
+            using (var c = new SqlConnection(Conexion))
+            {
+                c.Open();
+                using (var r = new SqlCommand(sql, c).ExecuteReader())
+                    while (r.Read()) { var f = new object[r.FieldCount]; r.GetValues(f); filas.Add(f); }
+            }
+            return filas;
         }
 
         public object Lee(string sql, params object[] valores)
@@ -110,6 +121,10 @@ namespace NorbeRia.Tests
         {
             if (!host.HasExited) host.Kill();
             Directory.Delete(Carpeta, true);
+            foreach (var l in llaves)
+                Ejecuta("Delete From " + l.Item1 + " Where " + l.Item2 + " Is Not Null" + (l.Item3.Length == 0 ? "" : " And " + l.Item2 + " Not In (" + string.Join(", ", l.Item3.Select((v, i) => "@p" + i)) + ")"), l.Item3);
+            Ejecuta("Delete From SACParam");
+            foreach (var p in parametros) Ejecuta("Insert Into SACParam (" + ColumnasParam + ") Values (@p0, @p1, @p2, @p3, @p4, @p5)", p);
         }
     }
 
