@@ -15,7 +15,8 @@ namespace NorbeRia.Tests
 {
     /// <summary>
     /// The site as served: sets the database server the pages read from the registry and starts the
-    /// web host on the site's folder. Needs the SQL Server stand-in running with DBSAC7's tables. Afterwards DBSAC7 holds again only what it held before.
+    /// web host on the site's folder. Needs the SQL Server stand-in running with DBSAC7's tables.
+    /// Afterwards DBSAC7 holds again only what it held before.
     /// </summary>
     public sealed class Sitio : IDisposable
     {
