@@ -25,6 +25,10 @@ namespace Dramerel.eFact.SDK.Retenciones
         [System.ComponentModel.EditorBrowsable(System.ComponentModel.EditorBrowsableState.Never)]
         private PagosaextranjerosEsBenefEfectDelCobro esBenefEfectDelCobroField;
 
+        private PagosaextranjerosNoBeneficiario noBeneficiarioInicial;
+
+        private PagosaextranjerosBeneficiario beneficiarioInicial;
+
         private static System.Xml.Serialization.XmlSerializer serializer;
 
         private static System.Xml.Serialization.XmlSerializer Serializer
@@ -49,6 +53,8 @@ namespace Dramerel.eFact.SDK.Retenciones
         {
             this.beneficiarioField = new PagosaextranjerosBeneficiario();
             this.noBeneficiarioField = new PagosaextranjerosNoBeneficiario();
+            this.noBeneficiarioInicial = this.noBeneficiarioField;
+            this.beneficiarioInicial = this.beneficiarioField;
             this.versionField = "1.0";
         }
 
@@ -115,11 +121,15 @@ namespace Dramerel.eFact.SDK.Retenciones
         }
         public void AgregarResidenteExtranjero(PagosaextranjerosNoBeneficiario residenteExtranjero) { 
             NoBeneficiario = residenteExtranjero;
+            if (Beneficiario == beneficiarioInicial)
+                Beneficiario = null;
         }
 
         public void AgregarResidenteMexico(PagosaextranjerosBeneficiario residenteMexico)
         {
             Beneficiario = residenteMexico;
+            if (NoBeneficiario == noBeneficiarioInicial)
+                NoBeneficiario = null;
         }
     }
 }
