@@ -83,6 +83,10 @@ namespace Dramerel.eFact.SDK3.CFDI
                     break;
                 }
             }
+            if (registroFiscalElement == null)
+            {
+                return null;
+            }
             return Deserialize(registroFiscalElement.OuterXml);
         }
         
