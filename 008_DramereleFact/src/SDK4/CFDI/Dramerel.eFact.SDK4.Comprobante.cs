@@ -171,7 +171,7 @@ namespace Dramerel.eFact.SDK4.CFDI {
                 this.Complemento.Any.Add(xmlDocument.DocumentElement);
             }
             catch
-            { }
+            { throw; }
         }
 
         public void AgregarComplementoDonat(Donatarias donat)
@@ -190,7 +190,7 @@ namespace Dramerel.eFact.SDK4.CFDI {
                 this.Complemento.Any.Add(xmlDocument.DocumentElement);
             }
             catch
-            { }
+            { throw; }
         }
 
         public void AgregarComplementoComercioExterior(ComercioExterior comercio)
@@ -209,7 +209,7 @@ namespace Dramerel.eFact.SDK4.CFDI {
                 this.Complemento.Any.Add(xmlDocument.DocumentElement);
             }
             catch
-            { }
+            { throw; }
         }
 
         public void AgregarComplementodetallista(detallista detallista)
@@ -228,7 +228,7 @@ namespace Dramerel.eFact.SDK4.CFDI {
                 this.Complemento.Any.Add(xmlDocument.DocumentElement);
             }
             catch
-            { }
+            { throw; }
         }
 
         public void AgregarComplementoINE(INE ine)
@@ -247,7 +247,7 @@ namespace Dramerel.eFact.SDK4.CFDI {
                 this.Complemento.Any.Add(xmlDocument.DocumentElement);
             }
             catch
-            { }
+            { throw; }
         }
 
         public void AgregarComplementoImpuestosLocal(ImpuestosLocales implocal)
@@ -266,7 +266,7 @@ namespace Dramerel.eFact.SDK4.CFDI {
                 this.Complemento.Any.Add(xmlDocument.DocumentElement);
             }
             catch
-            { }
+            { throw; }
         }
 
         public void AgregarComplementoleyendas(LeyendasFiscales leyendas)
@@ -285,7 +285,7 @@ namespace Dramerel.eFact.SDK4.CFDI {
                 this.Complemento.Any.Add(xmlDocument.DocumentElement);
             }
             catch
-            { }
+            { throw; }
         }
 
         public void AgregarComplementoCartaPorte(CartaPorte cartaporte20)
@@ -351,7 +351,7 @@ namespace Dramerel.eFact.SDK4.CFDI {
                 this.Complemento.Any.Add(xmlDocument.DocumentElement);
             }
             catch
-            { }
+            { throw; }
         }
 
         public void AgregarComplementoPagos(Pagos pagos)
@@ -370,7 +370,7 @@ namespace Dramerel.eFact.SDK4.CFDI {
                 this.Complemento.Any.Add(xmlDocument.DocumentElement);
             }
             catch
-            { }
+            { throw; }
         }
 
         public void CalculateRetencionesCOM()
@@ -978,7 +978,7 @@ namespace Dramerel.eFact.SDK4.CFDI {
                     if (this.Impuestos != null)
                     {
                         if (this.Impuestos.Retenciones == null && this.Impuestos.Traslados == null) this.Impuestos = null;
-                        else if (this.Impuestos.Retenciones.Count == 0 && this.Impuestos.Traslados.Count == 0) this.Impuestos = null;
+                        else if ((this.Impuestos.Retenciones == null || this.Impuestos.Retenciones.Count == 0) && (this.Impuestos.Traslados == null || this.Impuestos.Traslados.Count == 0)) this.Impuestos = null;
                     }
                 }
                 
