@@ -80,6 +80,9 @@ namespace Dramerel.eFact.SDK4.CFDI {
                 }
             }
 
+            if (element == null) {
+                return null;
+            }
             string xml = element.OuterXml;
             return Deserialize(xml);
         }
