@@ -61,7 +61,7 @@ namespace Dramerel.eFact.SDK5
     }
     
     /// <remarks/>
-    [System.Xml.Serialization.XmlArrayAttribute(Order=4)]
+    [System.Xml.Serialization.XmlArrayAttribute()]
     [System.Xml.Serialization.XmlArrayItemAttribute("Concepto", IsNullable=false)]
     public List<ComprobanteConcepto> Conceptos {
         get;
