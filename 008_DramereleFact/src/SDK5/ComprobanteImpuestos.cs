@@ -74,6 +74,7 @@ namespace Dramerel.eFact.SDK5 {
         /// Written only while TotalImpuestosRetenidosSpecified is true. Nothing here recomputes
         /// this total from Retenciones, so the caller must keep it consistent with that list.
         /// </summary>
+        [System.Xml.Serialization.XmlElementAttribute(Order=2)]
         public decimal TotalImpuestosRetenidos {
             get {
                 return this.totalImpuestosRetenidosField;
@@ -100,6 +101,7 @@ namespace Dramerel.eFact.SDK5 {
         /// Written only while TotalImpuestosTrasladadosSpecified is true. It is not derived from
         /// Traslados.
         /// </summary>
+        [System.Xml.Serialization.XmlElementAttribute(Order=3)]
         public decimal TotalImpuestosTrasladados {
             get {
                 return this.totalImpuestosTrasladadosField;
