@@ -38,7 +38,8 @@ namespace NorbeRia
         {
             string Num2Text = "";
             value = Math.Truncate(value);
-            if (value == 0) Num2Text = "CERO";
+            if (value < 0) Num2Text = "MENOS " + toText(-value);
+            else if (value == 0) Num2Text = "CERO";
             else if (value == 1) Num2Text = "UNO";
             else if (value == 2) Num2Text = "DOS";
             else if (value == 3) Num2Text = "TRES";
