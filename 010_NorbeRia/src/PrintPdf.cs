@@ -49,15 +49,11 @@ namespace NorbeRia
             R = RutaArchivoLog + R;
 
             try {
-                // Any exception from generating the QR is swallowed, and the finally block sets b
-                // to true. Because of this the "not generated" branch below is never reached from
-                // here.
+                // Any exception from generating the QR is swallowed and leaves b false, so the
+                // "not generated" branch below is taken.
                 b = EspecialesPdf.GeneraCBBJPEGv3(RFCEmisor,RFCReceptor, (double) Total, UUID, FolderSalida + UUID + ".jpg", SelloDigital);
             } catch (Exception){
 
-            } finally
-            {
-                b = true;
             }
             if (b)
             {
@@ -136,8 +132,8 @@ namespace NorbeRia
             }
             else
             {
-                // On failure this returns whatever CodigoQR already held, which may be null or a
-                // previous image.
+                // On failure this clears CodigoQR and returns null.
+                CodigoQR = null;
                 return CodigoQR;
             }
         }
@@ -160,6 +156,7 @@ namespace NorbeRia
             }
             else
             {
+                CodigoQR = null;
                 return CodigoQR;
             }
         }
