@@ -140,6 +140,8 @@ namespace NorbeRia
                     }
                 }
 
+                iSQLConnection.Close();
+
                 if (!sError)
                 {
                     if (File.Exists(pDirectorioArchivo + sNombreCFD.Replace(".pdf", ".xml")))
