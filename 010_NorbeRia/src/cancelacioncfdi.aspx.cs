@@ -291,6 +291,11 @@ namespace NorbeRia
                     MyConnection.Dispose();
                     Response.End();
                 }
+                finally
+                {
+                    MyConnectionEscritura.Close();
+                    MyConnectionEscritura.Dispose();
+                }
 
                 try
                 {
@@ -420,7 +425,7 @@ namespace NorbeRia
                             try
                             {
                                 Sw.WriteStr(SId + ".Guarda Acuse.", rutalog);
-                                File.WriteAllText(FolderSalida + Documento.Replace(".xml", "Canc.xml"), LaRespuesta.XmlAcuseSAT, Encoding.ASCII);
+                                File.WriteAllText(FolderSalida + Documento.Replace(".xml", "Canc.xml"), LaRespuesta.XmlAcuseSAT, Encoding.UTF8);
 
                                 LeeDatXml.LeeXmlCanc(FolderSalida + Documento.Replace(".xml", "Canc.xml"));
                                 Sw.WriteStr(SId + ".Respuesta:" + LeeDatXml.EstatusUUID, rutalog);
@@ -435,7 +440,7 @@ namespace NorbeRia
                             }
 
                             /// actualiza solicitud sat
-                            sacvtacfd.ActualizaVtaCFDSolCancelacion(Empresa, Ejercicio, Periodo, SerieBD, TipoDoc, Sucursal + SSerie, iFolio, TipoNota, MyConnection);
+                            sacvtacfd.ActualizaVtaCFDSolCancelacion(Empresa, Ejercicio, Periodo, SerieBD, TipoDoc, Ticket ? Sucursal + SSerie : SSerie, iFolio, TipoNota, MyConnection);
 
                             // COnsulta QR SAT estatus
                             Sw.WriteStr(SId + ".Consulta Estatus SAT.", rutalog);                       
@@ -508,6 +513,8 @@ namespace NorbeRia
                                 }
 
                                 LRespuesta.Text = "Se ha cancelado la factura electrónica de forma correcta";
+                                MyConnection.Close();
+                                MyConnection.Dispose();
 
                             }
 
@@ -582,6 +589,8 @@ namespace NorbeRia
                         {
                             Sw.WriteStr(SId + ".No se ha cancelado el coprobante, aun es vigente. Error:" + LaRespuesta.CodigoError, rutalog);
                             LRespuesta.Text = "CancelaCFDi. El SAT ha contestado con Error: " + LaRespuesta.CodigoError + ". Documento Vigente.";
+                            MyConnection.Close();
+                            MyConnection.Dispose();
                         }
                     }
                     catch (Exception Ex)
@@ -599,6 +608,8 @@ namespace NorbeRia
                 else
                 {
                     Response.Write(PatronError.Replace("%Error%", "No existe el Folio del Documento a cancelar"));
+                    MyConnection.Close();
+                    MyConnection.Dispose();
                     return;
                 }
             }
