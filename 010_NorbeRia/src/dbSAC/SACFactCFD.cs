@@ -22,10 +22,10 @@ namespace NorbeRia.dbSAC
         /// </summary>
         public void LeeFactCFD(string Oficina, string Serie, string Factura, SqlConnection Coneccion)
         {
+            SqlDataReader MyReader2 = null;
             try
             {
                 Error = "";
-                SqlDataReader MyReader2 = null;
                 SqlCommand CommandM2 = new SqlCommand("Select * From SACFactCFD " +
                     " Where Oficina = @Oficina " +
                     "   And Serie = @Serie " +
@@ -53,6 +53,11 @@ namespace NorbeRia.dbSAC
             catch (Exception Ex)
             {
                 Error = "Error." + Ex.Message;
+            }
+            finally
+            {
+                if (MyReader2 != null && !MyReader2.IsClosed)
+                    MyReader2.Close();
             }
         }
 
