@@ -51,9 +51,9 @@ namespace NorbeRia.dbSAC
             ComprobanteConcepto information = new ComprobanteConcepto();
             List<ComprobanteConcepto> ListaConceptos = new List<ComprobanteConcepto>();
            
+            SqlDataReader DReader = null;
             try
             {
-                SqlDataReader DReader = null;
                 // IVA is computed in SQL at a fixed 16% of SubTotalIva16, and each IEPS amount as
                 // its subtotal times PorcIepsNN/100. For example, SubTotalIEPS01 = 200.00 with
                 // PorcIeps01 = 8 gives IEPS01 = 16.00. The trailing * also returns the raw columns
@@ -245,6 +245,7 @@ namespace NorbeRia.dbSAC
             catch (Exception ex)
             {
                 ErrorC = "Error." + ex.Message;
+                if (DReader != null) DReader.Close();
                 return ListaConceptos;
             }
         }
@@ -263,9 +264,9 @@ namespace NorbeRia.dbSAC
             ComprobanteImpuestosTraslado information = new ComprobanteImpuestosTraslado();
             List<ComprobanteImpuestosTraslado> ListaImpuestos = new List<ComprobanteImpuestosTraslado>();
 
+            SqlDataReader DReader = null;
             try
             {
-                SqlDataReader DReader = null;
                 // One transfer is produced per distinct IEPS rate. Here the tax is summed before
                 // rounding, while each concept rounds its own tax, so the totals can differ by
                 // cents.
@@ -474,6 +475,7 @@ namespace NorbeRia.dbSAC
             catch (Exception ex)
             {
                 ErrorI = "Error." + ex.Message;
+                if (DReader != null) DReader.Close();
                 return ListaImpuestos;
             }
         }
