@@ -512,7 +512,6 @@ CREATE TABLE SACNCreditoCFD (
     Folio int NOT NULL,
     SerieCFD varchar(10) NULL,
     NCreditoCFD varchar(20) NULL,
-    FacturaCFD varchar(20) NULL,
     NombreCFD varchar(200) NULL,
     CFDCancelado bit NOT NULL DEFAULT 0,
     CFDCanceladoFecha datetime NULL,

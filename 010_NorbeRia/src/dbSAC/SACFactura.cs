@@ -379,6 +379,8 @@ namespace NorbeRia.dbSAC
             try
             {
                 Int32 Folio = SiguienteFolioCFD(Sucursal, Caja, CorteD, CorteT, Venta, Coneccion);
+                if (this.Error != "")
+                    return;
 
                 SqlCommand cmdDatosFactura = new SqlCommand("Insert Into SACNCreditoCFD " +
                     "(Sucursal, Caja, CorteD, CorteT, Venta, SerieCFD, NCreditoCFD, NombreCFD, CFDCancelado, CFDSelloDigital,CFDXML,CFDCadenaOriginal,CFDCertificado, AprobacionNumero,AprobacionAge, Capturo,FechaAlta,FechaAltaHora,Total, Iva, TimbradoFolioFiscal, TimbradoFechaHora, CFDCertificadoSAT, CFDSelloDigitalSAT, Folio)" +
@@ -478,7 +480,7 @@ namespace NorbeRia.dbSAC
                     "   And CorteT = @CorteT " +
                     "   And Venta = @Venta " +
                     "   And SerieCFD = @SerieCFD " +
-                    "   And FacturaCFD = @NCreditoCFD ", Coneccion);
+                    "   And NCreditoCFD = @NCreditoCFD ", Coneccion);
 
                 cmdPVenta.Parameters.AddWithValue("@Sucursal", Sucursal ?? "");
                 cmdPVenta.Parameters.AddWithValue("@Caja", Caja ?? "");
@@ -535,7 +537,7 @@ namespace NorbeRia.dbSAC
                     "   And CorteT = @CorteT " +
                     "   And Venta = @Venta " +
                     "   And SerieCFD = @SerieCFD " +
-                    "   And FacturaCFD = @NCreditoCFD ", Coneccion);
+                    "   And NCreditoCFD = @NCreditoCFD ", Coneccion);
 
                 cmdACFactura.Parameters.AddWithValue("@Sucursal", Sucursal ?? "");
                 cmdACFactura.Parameters.AddWithValue("@Caja", Caja ?? "");
@@ -707,8 +709,8 @@ namespace NorbeRia.dbSAC
                         Concepto.Cantidad = Math.Round((decimal)reader["Cantidad"], 4, MidpointRounding.AwayFromZero);
                         Concepto.Unidad = "Actividad";
                         Concepto.Descripcion = espaciosblanco.QuitaEspaciosBlanco(reader["ProductoNombre"].ToString());
-                        // ValorUnitario is the price after the line discount, kept to 4 decimals.
-                        Concepto.ValorUnitario = Math.Round((Decimal)reader["Precio"] * (1 - (Decimal)reader["PorcDesc"] / 100), 4, MidpointRounding.AwayFromZero);
+                        // ValorUnitario is the price before the line discount, kept to 4 decimals.
+                        Concepto.ValorUnitario = Math.Round((Decimal)reader["Precio"], 4, MidpointRounding.AwayFromZero);
                         // Importe is the gross amount and the discount goes in Descuento. With
                         // Cantidad 3, Precio 10.00 and PorcDesc 5 these are 30.00 and 1.50.
                         Concepto.Importe = Math.Round((Decimal)reader["Cantidad"] * (Decimal)reader["Precio"], 2, MidpointRounding.AwayFromZero);
@@ -744,14 +746,14 @@ namespace NorbeRia.dbSAC
                             this.IEPSR = Math.Round((Concepto.Importe - Concepto.Descuento) * ((Decimal)reader["IepsPorc"] / 100), 2, MidpointRounding.AwayFromZero);
                             this.TotalImporteConceptoTraslado += this.IEPSR;
 
-                            // Base is worked back from the rounded IEPS, e.g. 2.28 / 0.08 =
-                            // 28.5000. LeeNCredC may have switched this thread to es-ES, where
+                            // Base is the amount after the line discount, e.g. 28.50.
+                            // LeeNCredC may have switched this thread to es-ES, where
                             // ToString writes a decimal comma. The Replace turns that comma into a
                             // dot, and PadRight fills to 8 characters, so 8% becomes "0.080000".
                             // Text longer than 8 characters is not cut.
                             Concepto.Impuestos.Traslados.Add(new ComprobanteConceptoImpuestosTraslado()
                             {
-                                Base = Math.Round((decimal)this.IEPSR / ((decimal)reader["IEPSPorc"] / 100), 4, MidpointRounding.AwayFromZero),
+                                Base = Math.Round(Concepto.Importe - Concepto.Descuento, 4, MidpointRounding.AwayFromZero),
                                 Impuesto = "003",
                                 TipoFactor = "Tasa",
                                 TasaOCuota = (Math.Round((Decimal)reader["IEPSPorc"], 2, MidpointRounding.AwayFromZero) / 100).ToString().Replace(",", ".").PadRight(8, '0'),
@@ -794,12 +796,12 @@ namespace NorbeRia.dbSAC
                             this.IVAR = Math.Round((Concepto.Importe - Concepto.Descuento + this.IEPSR) * ((Decimal)reader["PorcIva"] / 100), 2, MidpointRounding.AwayFromZero);
                             this.TotalImporteConceptoTraslado += this.IVAR;
 
-                            // Base is worked back from the rounded IVA, e.g. 4.92 / 0.16 =
-                            // 30.7500. TasaOCuota is formatted as for IEPS, so 16% gives
+                            // Base is the amount that IVA is charged on, e.g. 30.78.
+                            // TasaOCuota is formatted as for IEPS, so 16% gives
                             // "0.160000".
                             Concepto.Impuestos.Traslados.Add(new ComprobanteConceptoImpuestosTraslado()
                             {
-                                Base = Math.Round((decimal)this.IVAR / ((decimal)reader["PorcIva"] / 100), 4, MidpointRounding.AwayFromZero),
+                                Base = Math.Round(Concepto.Importe - Concepto.Descuento + this.IEPSR, 4, MidpointRounding.AwayFromZero),
                                 Impuesto = "002",
                                 TipoFactor = "Tasa",
                                 TasaOCuota = (Math.Round((Decimal)reader["PorcIva"], 2, MidpointRounding.AwayFromZero) / 100).ToString().Replace(",", ".").PadRight(8, '0'),
