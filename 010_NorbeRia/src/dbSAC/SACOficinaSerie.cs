@@ -154,8 +154,8 @@ namespace NorbeRia.dbSAC
                 SqlDataReader TmpDataTable1 = null;
                 SqlCommand Tmp1 = new SqlCommand();
                 SqlCommand Tmp2 = new SqlCommand("", Coneccion);
-                // If the sale row does not exist, HasRows stays false and nothing changes Contar,
-                // so the loop never ends. Callers must pass the key of an existing sale.
+                // If the sale row does not exist, HasRows stays false and the method sets Error
+                // and returns 0.
                 while (Contar > 1)
                 {
                     SqlCmd = new SqlCommand(SqlUpdate, Coneccion);
@@ -213,6 +213,12 @@ namespace NorbeRia.dbSAC
                         }
                         
                     }
+                    else
+                    {
+                        TmpDataTable1.Close();
+                        Error = "Error.Venta no encontrada.";
+                        return 0;
+                    }
                 }
                 // The reader was already closed inside the loop. Closing it again has no effect.
                 TmpDataTable1.Close();
@@ -228,8 +234,8 @@ namespace NorbeRia.dbSAC
         /// <summary>
         /// This is the same algorithm as SiguienteFolio, but SerieCFD is stored as office plus
         /// series. The uniqueness check is limited to that SerieCFD, so equal numbers in other
-        /// series do not force a retry. The same endless-loop rule applies when the sale row is
-        /// missing.
+        /// series do not force a retry. When the sale row is missing, it likewise sets Error and
+        /// returns 0.
         /// </summary>
         public int SiguienteFolioParamTicket(string Oficina, string Serie, string Sucursal, string Caja, string CorteD, string CorteT, string Venta, System.Data.SqlClient.SqlConnection Coneccion)
         {
@@ -310,6 +316,12 @@ namespace NorbeRia.dbSAC
                             TmpDataTable1.Close();
                         }
 
+                    }
+                    else
+                    {
+                        TmpDataTable1.Close();
+                        Error = "Error.Venta no encontrada.";
+                        return 0;
                     }
                 }
                 TmpDataTable1.Close();
