@@ -5,15 +5,14 @@ using System.Data.SqlClient;
 namespace NorbeRia.dbSAC
 {
     /// <summary>
-    /// Session checks against SACSesion. B and i are static, so concurrent requests share them. The
-    /// returned value is still taken from the same call's count.
+    /// Session checks against SACSesion.
     /// </summary>
     public class SACSesion
     {
         public string Error="";
         public string Capturo = "";
-        static bool B;
-        static int  i;
+        bool B;
+        int  i;
         /// <summary>
         /// Returns true only when at least one row has this session id. Query errors return false
         /// with Error set, so they look the same as an unknown session.
