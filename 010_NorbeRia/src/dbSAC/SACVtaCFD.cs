@@ -121,10 +121,9 @@ namespace NorbeRia.dbSAC
 
 
         /// <summary>
-        /// Stores one stamped invoice. Folio is taken first from SiguienteFolioCFD, and a failure
-        /// there is overwritten by this method's Error reset only if it happens before; a 0 Folio
-        /// can still be inserted. The row starts with CFDCancelado = 0 and both Aprobacion columns
-        /// at 0.
+        /// Stores one stamped invoice. Folio is taken first from SiguienteFolioCFD; if that fails,
+        /// nothing is inserted and Error keeps its message. The row starts with CFDCancelado = 0
+        /// and both Aprobacion columns at 0.
         /// </summary>
         public void InsertaCFDI(String Sucursal, String Caja, String CorteD, String CorteT, String Venta, String Serie, string FolioFactura, String SelloDigital,
                                 String Xml, String CadenaOriginal, String Certificado, String Capturo, DateTime FechaEmision, decimal Total, decimal TotalImpuestos,
@@ -137,6 +136,8 @@ namespace NorbeRia.dbSAC
             try
             {
                 Int32 Folio = SiguienteFolioCFD(Sucursal, Caja, CorteD, CorteT, Venta, Coneccion);
+                if (Error != "")
+                    return;
 
                 SqlCommand cmd = new SqlCommand("Insert Into SACConsolidaVtaCFD " +
                                       "(Sucursal, Caja, CorteD, CorteT, Venta, SerieCFD, FacturaCFD, NombreCFD, CFDCancelado, CFDSelloDigital, " +
