@@ -137,6 +137,7 @@ public class SACVtaD
 	   {
 
 		Concepto = new ComprobanteConcepto();
+		IEPSR = 0;
 		Concepto.Cantidad = Math.Round((decimal)Resultado["Cantidad"], 4, MidpointRounding.AwayFromZero);
 		Concepto.Unidad = espaciosblanco.QuitaEspaciosBlanco(Resultado["Unidad"].ToString());
 		Concepto.NoIdentificacion = Resultado["Producto"].ToString();
@@ -182,7 +183,7 @@ public class SACVtaD
 		{
 		 IEPSR = Math.Round((Concepto.Importe - Concepto.Descuento) * ((decimal)Resultado["IepsPorc"] / 100), 2, MidpointRounding.AwayFromZero);
 		 TotalImporteConceptoTraslado += IEPSR;
-		 Concepto.Impuestos.Traslados.Add(new ComprobanteConceptoImpuestosTraslado(){Base = Math.Round(IEPSR / (((decimal)Resultado["IEPSPorc"]) / 100), 4, MidpointRounding.AwayFromZero),
+		 Concepto.Impuestos.Traslados.Add(new ComprobanteConceptoImpuestosTraslado(){Base = Math.Round(Concepto.Importe - Concepto.Descuento, 4, MidpointRounding.AwayFromZero),
 						   Impuesto = "003",
 						   TipoFactor = "Tasa",
 						   TasaOCuota = (Math.Round(((decimal)Resultado["IEPSPorc"]), 2, MidpointRounding.AwayFromZero) / 100).ToString().Replace(",", ".").PadRight(8, '0'),
@@ -211,23 +212,23 @@ public class SACVtaD
 		 }
 		 if ((decimal)Resultado["IepsPorc"] == PorcIEPS01)
 		 {
-		  BaseIEPS01 += Math.Round(IEPSR / (((decimal)Resultado["IEPSPorc"]) / 100), 4, MidpointRounding.AwayFromZero);
+		  BaseIEPS01 += Math.Round(Concepto.Importe - Concepto.Descuento, 4, MidpointRounding.AwayFromZero);
 		 }
 		 else if ((decimal)Resultado["IepsPorc"] == PorcIEPS02)
 		 {
-		  BaseIEPS02 += Math.Round(IEPSR / (((decimal)Resultado["IEPSPorc"]) / 100), 4, MidpointRounding.AwayFromZero);
+		  BaseIEPS02 += Math.Round(Concepto.Importe - Concepto.Descuento, 4, MidpointRounding.AwayFromZero);
 		 }
 		 else if ((decimal)Resultado["IepsPorc"] == PorcIEPS03)
 		 {
-		  BaseIEPS03 += Math.Round(IEPSR / (((decimal)Resultado["IEPSPorc"]) / 100), 4, MidpointRounding.AwayFromZero);
+		  BaseIEPS03 += Math.Round(Concepto.Importe - Concepto.Descuento, 4, MidpointRounding.AwayFromZero);
 		 }
 		 else if ((decimal)Resultado["IepsPorc"] == PorcIEPS04)
 		 {
-		  BaseIEPS04 += Math.Round(IEPSR / (((decimal)Resultado["IEPSPorc"]) / 100), 4, MidpointRounding.AwayFromZero);
+		  BaseIEPS04 += Math.Round(Concepto.Importe - Concepto.Descuento, 4, MidpointRounding.AwayFromZero);
 		 }
 		 else if ((decimal)Resultado["IepsPorc"] == PorcIEPS05)
 		 {
-		  BaseIEPS05 += Math.Round(IEPSR / (((decimal)Resultado["IEPSPorc"]) / 100), 4, MidpointRounding.AwayFromZero);
+		  BaseIEPS05 += Math.Round(Concepto.Importe - Concepto.Descuento, 4, MidpointRounding.AwayFromZero);
 		 }
 		}
 
@@ -241,7 +242,7 @@ public class SACVtaD
 		 TotalImporteConceptoTraslado += IVAR;
 		 if (IVAR > 0)
 		 {
-		  Concepto.Impuestos.Traslados.Add(new ComprobanteConceptoImpuestosTraslado(){Base = Math.Round(IVAR / (((decimal)Resultado["PorcIva"]) / 100), 2, MidpointRounding.AwayFromZero),
+		  Concepto.Impuestos.Traslados.Add(new ComprobanteConceptoImpuestosTraslado(){Base = Math.Round(Concepto.Importe - Concepto.Descuento + IEPSR, 2, MidpointRounding.AwayFromZero),
 						   Impuesto = "002",
 						   TipoFactor = "Tasa",
 						   TasaOCuota = (Math.Round(((decimal)Resultado["PorcIva"]), 2, MidpointRounding.AwayFromZero) / 100).ToString().Replace(",", ".").PadRight(8, '0'),
@@ -258,11 +259,11 @@ public class SACVtaD
 		  }
 		  if ((decimal)Resultado["PorcIva"] == 16)
 		  {
-		   BaseIva16 += Math.Round(IVAR / (((decimal)Resultado["PorcIva"]) / 100), 2, MidpointRounding.AwayFromZero);
+		   BaseIva16 += Math.Round(Concepto.Importe - Concepto.Descuento + IEPSR, 2, MidpointRounding.AwayFromZero);
 		  }
 		  if ((decimal)Resultado["PorcIva"] == 8)
 		  {
-		   BaseIva8 += Math.Round(IVAR / (((decimal)Resultado["PorcIva"]) / 100), 2, MidpointRounding.AwayFromZero);
+		   BaseIva8 += Math.Round(Concepto.Importe - Concepto.Descuento + IEPSR, 2, MidpointRounding.AwayFromZero);
 		  }
 		 }
 		}
