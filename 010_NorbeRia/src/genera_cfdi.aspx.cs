@@ -182,6 +182,7 @@ namespace NorbeRia
                         LogError.WriteStr(SesionId + "." + Conec.BaseValor + " Base:" + Globales.BaseDeDatos, Directorio);
                         dbSQL = new SqlConnection(Conec.MiConeccionS2);
                         dbSQLDet = new SqlConnection(Conec.MiConeccionS2);
+                        Unload += delegate { dbSQL.Dispose(); dbSQLDet.Dispose(); };
                         try
                         {
                             dbSQL.ConnectionString = Conec.MiConeccionS2;
@@ -1008,10 +1009,7 @@ namespace NorbeRia
                                     cfdFirmado.GuardarArchivo(@varPathOut + varPathXmlNew + ".xml", false);
 
                                     // Paso 4: Opcional, asignar instruciones de modo de prueba (modo testing)
-                                    if (modoPrueba)
-                                    {
-                                        eFact.TestMode = true;
-                                    }
+                                    eFact.TestMode = modoPrueba;
 
                                     // Paso 5: Procesar/Timbrar el CFDi.
                                     // Esto significa que se hace la comunicación con PAC para obtener un TFD.
