@@ -174,7 +174,7 @@ namespace NorbeRia
                         { location = System.Configuration.ConfigurationManager.AppSettings["Location_Detalle"]; }
                         log.WriteStr(sid + ".location:" + location, MyPathLogRegresa);
 
-                        location = location + "?SId=" + sid + "&Clave=" + clave;
+                        location = location + "?SId=" + HttpUtility.UrlEncode(sid) + "&Clave=" + HttpUtility.UrlEncode(clave);
                         AvisoError = AvisoError.Replace("%Location%", location);
                         AvisoErrorRegenera = AvisoErrorRegenera.Replace("%Location%", location);
                     }
@@ -191,6 +191,7 @@ namespace NorbeRia
 
                     SqlConnection cnx_venta = new SqlConnection(sac_conexion.MiConeccionS2);
                     SqlConnection cnx_seguir = new SqlConnection(sac_conexion.MiConeccionS2);
+                    Unload += delegate { cnx_venta.Dispose(); cnx_seguir.Dispose(); };
 
                     if (sac_conexion.Error != "")
                     {
@@ -1118,8 +1119,7 @@ namespace NorbeRia
                                 MyXmlCFD = MyComprobante.Serialize(false);
                                 MyComprobante.GuardarArchivo(MyPathLog_Folio + MyNombreArchivoCFD + ".xml", false);
 
-                                if (MyModoPrueba)
-                                { Dramerel.eFact.SDK4.eFact.TestMode = true; }
+                                Dramerel.eFact.SDK4.eFact.TestMode = MyModoPrueba;
 
                                 log.WriteStr(sid + ".Timbrar folio." + MyEmisorSerieF + MyFolioCFDI.ToString(), MyPathLogRegresa);
                                 log.WriteStr(sid + ".cfdiEmisor.Rfc:" + MycfdiCE.Rfc, MyPathLogRegresa);
