@@ -164,6 +164,7 @@ namespace NorbeRia
                     clswrite.WriteStr(sId + "." + cn.BaseValor + " Base:" + Globales.BaseDeDatos, str6);
                     SqlConnection connection = new SqlConnection(cn.MiConeccionS2);
                     SqlConnection connection2 = new SqlConnection(cn.MiConeccionS2);
+                    Unload += delegate { connection.Dispose(); connection2.Dispose(); };
                     try
                     {
                         connection.ConnectionString = cn.MiConeccionS2;
@@ -338,6 +339,8 @@ namespace NorbeRia
                             catch (Exception exception3)
                             {
                                 clswrite.WriteStr(sId + "." + str54 + str55 + num2.ToString() + ".Error al leer los conceptos de la Factura - SACFactD." + exception3.Message, str6);
+                                Response.Write(text.Replace("%Error%", "Error al leer los conceptos de la Factura. " + exception3.Message));
+                                Response.End();
                             }
                             try
                             {
@@ -349,6 +352,8 @@ namespace NorbeRia
                             catch (Exception exception4)
                             {
                                 clswrite.WriteStr(sId + "." + str54 + str55 + num2.ToString() + ".Error al leer los impuestos de la Factura - SACVtaD." + exception4.Message, str6);
+                                Response.Write(text.Replace("%Error%", "Error al leer los impuestos de la Factura. " + exception4.Message));
+                                Response.End();
                             }
                             if ((sACFactD.ErrorC != "") || (sACFactD.ErrorI != "") || (sACFactD.ErrorCG != ""))
                             {
@@ -363,6 +368,11 @@ namespace NorbeRia
                                 if (sACFactD.ErrorCG != "")
                                 {
                                     clswrite.WriteStr(sId + "." + str54 + str55 + num2.ToString() + ".Error al leer los conceptos agrupados. " + sACFactD.ErrorCG, str6);
+                                }
+                                if ((sACFactD.ErrorC != "") || (sACFactD.ErrorI != ""))
+                                {
+                                    Response.Write(text.Replace("%Error%", "Error al leer la Factura. " + sACFactD.ErrorC + sACFactD.ErrorI));
+                                    Response.End();
                                 }
                             }
                         }
@@ -876,10 +886,7 @@ Tel:" + str19;
                                 str68 = comprobanteTransformado.Serialize(false);
                                 comprobanteTransformado.GuardarArchivo((str63 + str14 + ".xml"), false);
                                 clswrite.WriteStr(sId + "." + str54 + str55 + num2.ToString() + ".Timbrar.", str6);
-                                if (modoPrueba)
-                                {
-                                    Dramerel.eFact.SDK4.eFact.TestMode = true;
-                                }
+                                Dramerel.eFact.SDK4.eFact.TestMode = modoPrueba;
                                 cfdiComprobanteTimbrado = Dramerel.eFact.SDK4.eFact.TimbrarComprobante(licencia, comprobanteTransformado, null);
                                 clswrite.WriteStr(sId + "." + str54 + str55 + num2.ToString() + ".Fin Timbrar folio.", str6);
                                 str68 = cfdiComprobanteTimbrado.Serialize(false);
