@@ -69,7 +69,7 @@ namespace NorbeRia
                 {
                     write.WriteStr(session + ".No se ha podido establecer el ODBC de la Base.", str13);
                     this.Response.Write(str3.Replace("%Error%", "No se ha podido establecer el ODBC de la Base."));
-                    Environment.Exit(1);
+                    this.Response.End();
                 }
                 else
                 {
@@ -90,7 +90,8 @@ namespace NorbeRia
                         myConnection.Dispose();
                         connection2.Close();
                         connection2.Dispose();
-                        Environment.Exit(1);
+                        this.Response.Write(str3.Replace("%Error%", "No se ha podido establecer la conexión con el servidor."));
+                        this.Response.End();
                     }
                 }
                 Licencia licencia = new Licencia();
@@ -115,6 +116,7 @@ namespace NorbeRia
                     if (!session2.LeeSesion(session, myConnection))
                     {
                         this.Response.Write(str3.Replace("%Error%", "No existe la sesion"));
+                        connection2.Dispose();
                         myConnection.Close();
                         myConnection.Dispose();
                         this.Response.End();
@@ -124,6 +126,7 @@ namespace NorbeRia
                 {
                     this.Response.Write(str3.Replace("%Error%", "sacsesion.LeeSesion. Error al validar la Sesion"));
                     this.Response.Write(str3.Replace("%Error%", "sacsesion.LeeSesion. " + HttpUtility.HtmlEncode(exception3.Message)));
+                    connection2.Dispose();
                     myConnection.Close();
                     myConnection.Dispose();
                     this.Response.End();
@@ -148,6 +151,7 @@ namespace NorbeRia
                 {
                     write.WriteStr(session + ".Error al Leer los parámetros." + sparam.Error, str13);
                     this.Response.Write(str3.Replace("%Error%", sparam.Error));
+                    connection2.Dispose();
                     myConnection.Close();
                     myConnection.Dispose();
                     this.Response.End();
@@ -204,6 +208,11 @@ namespace NorbeRia
                     myConnection.Dispose();
                     this.Response.End();
                 }
+                finally
+                {
+                    connection2.Close();
+                    connection2.Dispose();
+                }
                 try
                 {
                     scfd.LeeFactCFD(str9, str10, str11, myConnection);
@@ -256,7 +265,7 @@ namespace NorbeRia
                             write.WriteStr(session + ".Error al Leer el Certificado." + exception7.Message, str13);
                             myConnection.Close();
                             myConnection.Dispose();
-                            Environment.Exit(1);
+                            throw;
                         }
                     }
                     else
@@ -264,7 +273,7 @@ namespace NorbeRia
                         write.WriteStr(session + ".No existen los datos del Certificado para generar El Sello Digital", str13);
                         myConnection.Close();
                         myConnection.Dispose();
-                        Environment.Exit(1);
+                        throw new InvalidOperationException("No existen los datos del Certificado para generar El Sello Digital");
                     }
                 }
                 catch (Exception exception8)
@@ -302,7 +311,7 @@ namespace NorbeRia
                             try
                             {
                                 write.WriteStr(session + ".Guarda Acuse.", str13);
-                                System.IO.File.WriteAllText(str16 + str12.Replace(".xml", "Canc.xml"), respuesta.XmlAcuseSAT, System.Text.Encoding.ASCII);
+                                System.IO.File.WriteAllText(str16 + str12.Replace(".xml", "Canc.xml"), respuesta.XmlAcuseSAT, System.Text.Encoding.UTF8);
                                 xml.LeeXmlCanc(str16 + str12.Replace(".xml", "Canc.xml"));
                                 write.WriteStr(session + ".Respuesta:" + xml.EstatusUUID, str13);
                                 write.WriteStr(session + ".Acuse guardado.", str13);
@@ -367,6 +376,10 @@ namespace NorbeRia
                             this.LRespuesta.Text = "CancelaCFDi. El SAT ha contestado con Error: " + respuesta.CodigoError + ". Documento Vigente.";
                         }
                     }
+                    catch (System.Threading.ThreadAbortException)
+                    {
+                        throw;
+                    }
                     catch (Exception exception9)
                     {
                         write.WriteStr(session + ".Error Cancela Comprobante." + str9 + "," + str10 + "," + str11, str13);
@@ -381,6 +394,8 @@ namespace NorbeRia
                 {
                     this.Response.Write(str3.Replace("%Error%", "No existe el Folio del Documento a cancelar"));
                 }
+                myConnection.Close();
+                myConnection.Dispose();
                 write.WriteStr(session + ".--------------------------", str13);
                 return;
             }
