@@ -183,6 +183,7 @@ namespace NorbeRia
                             conn.Open();
                             dataConnReader.ConnectionString = miConeccion.MiConeccionS2;
                             dataConnReader.Open();
+                            Unload += (s, a) => { conn.Dispose(); dataConnReader.Dispose(); };
                         }
                         catch (Exception ex)
                         {
@@ -985,10 +986,7 @@ namespace NorbeRia
                                     false);
 
                                 //datos prueba timbrar
-                                if (modoPrueba == true)
-                                {
-                                    eFact.TestMode = true;
-                                }
+                                eFact.TestMode = modoPrueba;
 
                                 Comprobante comprobanteRecibido = eFact.TimbrarComprobante(dramerelValidationPortal,
                                     comprobanteFirmado, null);
@@ -1049,6 +1047,11 @@ namespace NorbeRia
                                         sesionid +
                                         ".Error al insertar información en SACNCreditoCFD." +
                                         miNCredCFD.Error, rutaArchivoDebitosExel);
+                                    Response.Write(avisoError.Replace("%Error%",
+                                        "sacncredcfd.InsertaCFDI. " + miNCredCFD.Error));
+                                    conn.Close();
+                                    conn.Dispose();
+                                    return;
                                 }
 
                                 miNCredC.ActualizaNCredC(sucursal, llaveDoc1, llaveDoc2, llaveDoc3, llaveDoc4, conn);
