@@ -140,6 +140,7 @@ namespace NorbeRia
                         str.WriteStr(SessionId + "." + conn.BaseValor + " Base:" + Globales.BaseDeDatos, path);
                         MiConeccion = new SqlConnection(conn.MiConeccionS2);
                         MiConeccion2 = new SqlConnection(conn.MiConeccionS2);
+                        Unload += delegate { MiConeccion.Dispose(); MiConeccion2.Dispose(); };
                         try
                         {
                             MiConeccion.ConnectionString = conn.MiConeccionS2;
@@ -545,6 +546,7 @@ namespace NorbeRia
                     str.WriteStr(SessionId + "." + conn.BaseValor + " Base:" + Globales.BaseDeDatos, path);
                     MiConeccion = new SqlConnection(conn.MiConeccionS2);
                     MiConeccion2 = new SqlConnection(conn.MiConeccionS2);
+                    Unload += delegate { MiConeccion.Dispose(); MiConeccion2.Dispose(); };
                     try
                     {
                         MiConeccion.ConnectionString = conn.MiConeccionS2;

@@ -83,6 +83,7 @@ namespace NorbeRia
                     iSQLConnection = new SqlConnection(ASConn.MiConeccionS2);
 
                     iSQLConnection2 = new SqlConnection(ASConn.MiConeccionS2);
+                    Unload += delegate { iSQLConnection.Dispose(); iSQLConnection2.Dispose(); };
 
                     try
                     {
@@ -204,6 +205,7 @@ namespace NorbeRia
                     iSQLConnection = new SqlConnection(ASConn.MiConeccionS2);
 
                     iSQLConnection2 = new SqlConnection(ASConn.MiConeccionS2);
+                    Unload += delegate { iSQLConnection.Dispose(); iSQLConnection2.Dispose(); };
 
                     try
                     {
