@@ -179,5 +179,37 @@ namespace NorbeRia.Tests
             Assert.Equal(("002", 100m, 16m), (total.Impuesto, total.Base, total.Importe));
             Assert.Equal(16m, vtad.TotalImpuestoTrasladado);
         }
+
+        [Fact]
+        public void CadaRenglonLlevaLaBaseDeSuPropioImporte()
+        {
+            // 10.00 with 8% IEPS and 16% VAT, then 10.33 with VAT only.
+            string of = Oficina();
+            s.Ejecuta("Insert Into SACConsolidaVtaD (Sucursal, Caja, CorteD, CorteT, Venta, Renglon, Producto, ProductoNombre, Cantidad, Precio, PorcIva, IepsPorc) " +
+                "Values (@p0, '1', '1', '1', '1', 1, 'P01', 'Uno', 1, 10, 16, 8), (@p0, '1', '1', '1', '1', 2, 'P02', 'Dos', 1, 10.33, 16, 0)", of);
+            var vtad = new SACVtaD();
+            using (var c = new SqlConnection(Sitio.Conexion))
+            using (var d = new SqlConnection(Sitio.Conexion))
+            {
+                c.Open(); d.Open();
+                var traslados = vtad.LeeConceptos(of, "1", "1", "1", "1", Globales.TipoIva, c, d).SelectMany(x => x.Impuestos.Traslados);
+                Assert.Equal(new[] { ("003", 10m, 0.80m), ("002", 10.80m, 1.73m), ("002", 10.33m, 1.65m) }, traslados.Select(t => (t.Impuesto, t.Base, t.Importe)));
+            }
+            Assert.Equal(21.13m, vtad.BaseIva16);
+        }
+
+        [Fact]
+        public void ElRenglonDeUnaNotaConDescuentoCuadraConSuImporte()
+        {
+            string of = Oficina();
+            s.Ejecuta("Insert Into SACNCreditoD (Sucursal, Caja, CorteD, CorteT, Venta, Renglon, ProductoNombre, Cantidad, Precio, PorcDesc, PorcIva) Values (@p0, '1', '1', '1', '9', 1, 'Devolucion', 3, 10, 5, 16)", of);
+            using (var c = new SqlConnection(Sitio.Conexion))
+            using (var d = new SqlConnection(Sitio.Conexion))
+            {
+                c.Open(); d.Open();
+                var concepto = Assert.Single(new SACNCredD().LeeConceptos(of, "1", "1", "1", "9", Globales.TipoIva, c, d));
+                Assert.Equal((10m, 30m, 1.50m), (concepto.ValorUnitario, concepto.Importe, concepto.Descuento));
+            }
+        }
     }
 }
