@@ -25,72 +25,71 @@ namespace NorbeRia
             Globales globales = new Globales();
             NorbeRia.dbSAC.Conexion conexion = new NorbeRia.dbSAC.Conexion();
             string session = base.Request.QueryString["SId"];
-            string str2 = base.Request.QueryString["Folio"];
-            string str3 = Globales.AvisoError.ToString();
-            string str13 = Globales.RGlobalCanc;
-            str13 = ConfigurationManager.AppSettings["DirectorioDefault"] + str13;
-            write.WriteStr(session + ".-----------------------------------------------------------INI", str13);
-            write.WriteStr(session + ".Proceso de Cancelación Inicializado. SesionId:" + session + " Folio Documento:" + str2, str13);
+            string folio = base.Request.QueryString["Folio"];
+            string patronError = Globales.AvisoError.ToString();
+            string rutaLog = Globales.RGlobalCanc;
+            rutaLog = ConfigurationManager.AppSettings["DirectorioDefault"] + rutaLog;
+            write.WriteStr(session + ".-----------------------------------------------------------INI", rutaLog);
+            write.WriteStr(session + ".Proceso de Cancelación Inicializado. SesionId:" + session + " Folio Documento:" + folio, rutaLog);
             this.LVersion.Text = Globales.Version.ToString();
             string serie = "";
-            string str5 = "";
-            string str6 = "";
-            string str7 = "";
-            string str8 = "";
-            string str9 = "";
-            string str10 = "";
-            string str11 = "";
-            string str12 = "";
-            string str14 = "";
+            string dirRutaCertificados = "";
+            string certificado = "";
+            string llavePrivada = "";
+            string passwordCer = "";
+            string claveOficina = "";
+            string serieFactura = "";
+            string factura = "";
+            string documento = "";
+            string ano = "";
             string str15 = "";
-            string str16 = "";
-            string str17 = "";
+            string folderSalida = "";
+            string mes = "";
             bool llaveMaestra = false;
             bool directorioFacElectronicaAgeMes = false;
-            if (str2 != null)
+            if (folio != null)
             {
                 try
                 {
-                    string[] strArray = str2.Split(new char[] { ',' });
-                    str9 = strArray[0];
-                    str10 = strArray[1];
-                    str11 = strArray[2];
-                    string str18 = str9 + str10 + str11 + "request.xml";
+                    string[] arrFolio = folio.Split(new char[] { ',' });
+                    claveOficina = arrFolio[0];
+                    serieFactura = arrFolio[1];
+                    factura = arrFolio[2];
                 }
-                catch (Exception exception)
+                catch (Exception ex)
                 {
-                    write.WriteStr(session + ".No se tienen los parametros necesarios para el proceso.." + exception.Message, str13);
+                    write.WriteStr(session + ".No se tienen los parametros necesarios para el proceso.." + ex.Message, rutaLog);
                     this.Response.End();
                 }
                 conexion.LeeBaseDeDatos(Globales.MiConeccionS, Globales.BaseDeDatos);
                 SqlConnection myConnection = new SqlConnection(conexion.MiConeccionS2);
-                SqlConnection connection2 = new SqlConnection(conexion.MiConeccionS2);
+                SqlConnection myConnectionEscritura = new SqlConnection(conexion.MiConeccionS2);
                 if (conexion.Error != "")
                 {
-                    write.WriteStr(session + ".No se ha podido establecer el ODBC de la Base.", str13);
-                    this.Response.Write(str3.Replace("%Error%", "No se ha podido establecer el ODBC de la Base."));
+                    write.WriteStr(session + ".No se ha podido establecer el ODBC de la Base.", rutaLog);
+                    this.Response.Write(patronError.Replace("%Error%", "No se ha podido establecer el ODBC de la Base."));
                     this.Response.End();
                 }
                 else
                 {
-                    write.WriteStr(session + "." + conexion.BaseValor + " Base:" + Globales.BaseDeDatos, str13);
+                    write.WriteStr(session + "." + conexion.BaseValor + " Base:" + Globales.BaseDeDatos, rutaLog);
                     myConnection = new SqlConnection(conexion.MiConeccionS2);
-                    connection2 = new SqlConnection(conexion.MiConeccionS2);
+                    myConnectionEscritura = new SqlConnection(conexion.MiConeccionS2);
                     try
                     {
                         myConnection.ConnectionString = conexion.MiConeccionS2;
                         myConnection.Open();
-                        connection2.ConnectionString = conexion.MiConeccionS2;
-                        connection2.Open();
+                        myConnectionEscritura.ConnectionString = conexion.MiConeccionS2;
+                        myConnectionEscritura.Open();
                     }
-                    catch (Exception exception2)
+                    catch (Exception ex)
                     {
-                        write.WriteStr(session + ".No se ha podido establecer la conexión con el servidor." + exception2.Message, str13);
+                        write.WriteStr(session + ".No se ha podido establecer la conexión con el servidor." + ex.Message, rutaLog);
                         myConnection.Close();
                         myConnection.Dispose();
-                        connection2.Close();
-                        connection2.Dispose();
-                        this.Response.Write(str3.Replace("%Error%", "No se ha podido establecer la conexión con el servidor."));
+                        myConnectionEscritura.Close();
+                        myConnectionEscritura.Dispose();
+                        this.Response.Write(patronError.Replace("%Error%", "No se ha podido establecer la conexión con el servidor."));
                         this.Response.End();
                     }
                 }
@@ -99,34 +98,34 @@ namespace NorbeRia
                 new eFact();
                 new Dramerel.eFact.SDK.eFact();
                 Comprobante comprobante = new Comprobante();
-                Dramerel.eFact.SDK.CFDI.Comprobante comprobante2 = new Dramerel.eFact.SDK.CFDI.Comprobante();
+                Dramerel.eFact.SDK.CFDI.Comprobante comprobanteV32 = new Dramerel.eFact.SDK.CFDI.Comprobante();
                 ComprobanteEmisor emisor = new ComprobanteEmisor();
-                Dramerel.eFact.SDK.CFDI.ComprobanteEmisor emisor2 = new Dramerel.eFact.SDK.CFDI.ComprobanteEmisor();
+                Dramerel.eFact.SDK.CFDI.ComprobanteEmisor emisorV32 = new Dramerel.eFact.SDK.CFDI.ComprobanteEmisor();
                 CancelcionServiceResponse respuesta = new CancelcionServiceResponse();
-                NorbeRia.dbSAC.SACSesion session2 = new NorbeRia.dbSAC.SACSesion();
+                NorbeRia.dbSAC.SACSesion sacsesion = new NorbeRia.dbSAC.SACSesion();
                 NorbeRia.dbSAC.SACOficina oficina = new NorbeRia.dbSAC.SACOficina();
-                NorbeRia.dbSAC.SACOficinaSerie serie3 = new NorbeRia.dbSAC.SACOficinaSerie();
-                NorbeRia.dbSAC.SACFactC yc = new NorbeRia.dbSAC.SACFactC();
-                NorbeRia.dbSAC.SACFactCFD scfd = new NorbeRia.dbSAC.SACFactCFD();
+                NorbeRia.dbSAC.SACOficinaSerie sacoficinaserie = new NorbeRia.dbSAC.SACOficinaSerie();
+                NorbeRia.dbSAC.SACFactC sacfactc = new NorbeRia.dbSAC.SACFactC();
+                NorbeRia.dbSAC.SACFactCFD sacfactcfd = new NorbeRia.dbSAC.SACFactCFD();
                 NorbeRia.dbSAC.SACParam sparam = new NorbeRia.dbSAC.SACParam();
                 bool paramTicket = false;
                 Xml xml = new Xml();
                 try
                 {
-                    if (!session2.LeeSesion(session, myConnection))
+                    if (!sacsesion.LeeSesion(session, myConnection))
                     {
-                        this.Response.Write(str3.Replace("%Error%", "No existe la sesion"));
-                        connection2.Dispose();
+                        this.Response.Write(patronError.Replace("%Error%", "No existe la sesion"));
+                        myConnectionEscritura.Dispose();
                         myConnection.Close();
                         myConnection.Dispose();
                         this.Response.End();
                     }
                 }
-                catch (Exception exception3)
+                catch (Exception ex)
                 {
-                    this.Response.Write(str3.Replace("%Error%", "sacsesion.LeeSesion. Error al validar la Sesion"));
-                    this.Response.Write(str3.Replace("%Error%", "sacsesion.LeeSesion. " + HttpUtility.HtmlEncode(exception3.Message)));
-                    connection2.Dispose();
+                    this.Response.Write(patronError.Replace("%Error%", "sacsesion.LeeSesion. Error al validar la Sesion"));
+                    this.Response.Write(patronError.Replace("%Error%", "sacsesion.LeeSesion. " + HttpUtility.HtmlEncode(ex.Message)));
+                    myConnectionEscritura.Dispose();
                     myConnection.Close();
                     myConnection.Dispose();
                     this.Response.End();
@@ -134,11 +133,11 @@ namespace NorbeRia
                 try
                 {
                     globales.LeeVersionBD(myConnection);
-                    write.WriteStr(session + ".Version: " + Globales.Version.ToString() + " DBVersionFecha:" + Globales.VersionBD, str13);
+                    write.WriteStr(session + ".Version: " + Globales.Version.ToString() + " DBVersionFecha:" + Globales.VersionBD, rutaLog);
                 }
-                catch (Exception exception4)
+                catch (Exception ex)
                 {
-                    write.WriteStr(session + ".Error. " + exception4.Message, str13);
+                    write.WriteStr(session + ".Error. " + ex.Message, rutaLog);
                 }
                 sparam.LeeParametros(myConnection);
                 if (sparam.Error == "")
@@ -149,120 +148,120 @@ namespace NorbeRia
                 }
                 else
                 {
-                    write.WriteStr(session + ".Error al Leer los parámetros." + sparam.Error, str13);
-                    this.Response.Write(str3.Replace("%Error%", sparam.Error));
-                    connection2.Dispose();
+                    write.WriteStr(session + ".Error al Leer los parámetros." + sparam.Error, rutaLog);
+                    this.Response.Write(patronError.Replace("%Error%", sparam.Error));
+                    myConnectionEscritura.Dispose();
                     myConnection.Close();
                     myConnection.Dispose();
                     this.Response.End();
                 }
                 try
                 {
-                    serie3.LeeSeries(str9, str10, int.Parse(str11), myConnection, connection2);
-                    if (serie3.Error == "")
+                    sacoficinaserie.LeeSeries(claveOficina, serieFactura, int.Parse(factura), myConnection, myConnectionEscritura);
+                    if (sacoficinaserie.Error == "")
                     {
-                        emisor.Rfc = serie3.RFC;
-                        emisor2.rfc = serie3.RFC;
-                        str5 = serie3.CFDDirectorio;
-                        str6 = serie3.CFDCertificado;
-                        str7 = serie3.CFDLlavePrivada;
-                        str8 = serie3.CFDCertificadoPass;
-                        str16 = serie3.CFDFolderSalida;
+                        emisor.Rfc = sacoficinaserie.RFC;
+                        emisorV32.rfc = sacoficinaserie.RFC;
+                        dirRutaCertificados = sacoficinaserie.CFDDirectorio;
+                        certificado = sacoficinaserie.CFDCertificado;
+                        llavePrivada = sacoficinaserie.CFDLlavePrivada;
+                        passwordCer = sacoficinaserie.CFDCertificadoPass;
+                        folderSalida = sacoficinaserie.CFDFolderSalida;
                         if (llaveMaestra)
                         {
                             licencia.RFC = "AAA010101AAA";
                             licencia.Serie = serie;
-                            licencia.FolioInicial = serie3.FolioInicial;
-                            licencia.FolioFinal = serie3.FolioFinal;
+                            licencia.FolioInicial = sacoficinaserie.FolioInicial;
+                            licencia.FolioFinal = sacoficinaserie.FolioFinal;
                             licencia.ClaveLicenciaSDK = "<SDK_LICENSE_KEY>";
-                            licencia.PACUsuario = serie3.PACUsuario;
-                            licencia.PACContraseña = serie3.PACContraseña;
+                            licencia.PACUsuario = sacoficinaserie.PACUsuario;
+                            licencia.PACContraseña = sacoficinaserie.PACContraseña;
                         }
                         else
                         {
-                            licencia.RFC = serie3.RFC;
+                            licencia.RFC = sacoficinaserie.RFC;
                             licencia.Serie = serie;
-                            licencia.FolioInicial = serie3.FolioInicial;
-                            licencia.FolioFinal = serie3.FolioFinal;
-                            licencia.ClaveLicenciaSDK = serie3.CFDLicencia;
-                            licencia.PACUsuario = serie3.PACUsuario;
-                            licencia.PACContraseña = serie3.PACContraseña;
+                            licencia.FolioInicial = sacoficinaserie.FolioInicial;
+                            licencia.FolioFinal = sacoficinaserie.FolioFinal;
+                            licencia.ClaveLicenciaSDK = sacoficinaserie.CFDLicencia;
+                            licencia.PACUsuario = sacoficinaserie.PACUsuario;
+                            licencia.PACContraseña = sacoficinaserie.PACContraseña;
                         }
                     }
                     else
                     {
-                        write.WriteStr(session + ".Error al leer la Serie." + serie3.Error, str13);
-                        this.Response.Write(str3.Replace("%Error%", serie3.Error));
+                        write.WriteStr(session + ".Error al leer la Serie." + sacoficinaserie.Error, rutaLog);
+                        this.Response.Write(patronError.Replace("%Error%", sacoficinaserie.Error));
                         myConnection.Close();
                         myConnection.Dispose();
                         this.Response.End();
                     }
                 }
-                catch (Exception exception5)
+                catch (Exception ex)
                 {
-                    write.WriteStr(session + ".Error al leer la Serie." + exception5.Message, str13);
-                    this.Response.Write(str3.Replace("%Error%", "sacoficinaserie.LeeSeries. Error al leer la Serie"));
-                    this.Response.Write(str3.Replace("%Error%", "sacoficinaserie.LeeSeries. " + serie3.Error));
-                    this.Response.Write(str3.Replace("%Error%", "sacoficinaserie.LeeSeries. " + HttpUtility.HtmlEncode(exception5.Message)));
+                    write.WriteStr(session + ".Error al leer la Serie." + ex.Message, rutaLog);
+                    this.Response.Write(patronError.Replace("%Error%", "sacoficinaserie.LeeSeries. Error al leer la Serie"));
+                    this.Response.Write(patronError.Replace("%Error%", "sacoficinaserie.LeeSeries. " + sacoficinaserie.Error));
+                    this.Response.Write(patronError.Replace("%Error%", "sacoficinaserie.LeeSeries. " + HttpUtility.HtmlEncode(ex.Message)));
                     myConnection.Close();
                     myConnection.Dispose();
                     this.Response.End();
                 }
                 finally
                 {
-                    connection2.Close();
-                    connection2.Dispose();
+                    myConnectionEscritura.Close();
+                    myConnectionEscritura.Dispose();
                 }
                 try
                 {
-                    scfd.LeeFactCFD(str9, str10, str11, myConnection);
-                    if (scfd.Error == "")
+                    sacfactcfd.LeeFactCFD(claveOficina, serieFactura, factura, myConnection);
+                    if (sacfactcfd.Error == "")
                     {
-                        str12 = scfd.NombreCFD.Replace(".pdf", ".xml");
-                        str14 = scfd.FechaFactura.Year.ToString();
-                        str17 = scfd.FechaFactura.Month.ToString().PadLeft(2, '0');
+                        documento = sacfactcfd.NombreCFD.Replace(".pdf", ".xml");
+                        ano = sacfactcfd.FechaFactura.Year.ToString();
+                        mes = sacfactcfd.FechaFactura.Month.ToString().PadLeft(2, '0');
                         if (directorioFacElectronicaAgeMes)
                         {
-                            str16 = str16 + str14 + @"\" + str17 + @"\";
+                            folderSalida = folderSalida + ano + @"\" + mes + @"\";
                         }
                     }
                     else
                     {
-                        write.WriteStr(session + ".Error al leer Folio existe." + scfd.Error, str13);
-                        this.Response.Write(str3.Replace("%Error%", scfd.Error));
+                        write.WriteStr(session + ".Error al leer Folio existe." + sacfactcfd.Error, rutaLog);
+                        this.Response.Write(patronError.Replace("%Error%", sacfactcfd.Error));
                         myConnection.Close();
                         myConnection.Dispose();
                         this.Response.End();
                     }
-                    xml.LeeXml(str16 + str12);
+                    xml.LeeXml(folderSalida + documento);
                 }
-                catch (Exception exception6)
+                catch (Exception ex)
                 {
-                    this.Response.Write(str3.Replace("%Error%", "sacfactcfd.LeeFactCFD. Error al obtener Folio Electónico Existente"));
-                    this.Response.Write(str3.Replace("%Error%", "sacfactcfd.LeeFactCFD. " + HttpUtility.HtmlEncode(exception6.Message)));
+                    this.Response.Write(patronError.Replace("%Error%", "sacfactcfd.LeeFactCFD. Error al obtener Folio Electónico Existente"));
+                    this.Response.Write(patronError.Replace("%Error%", "sacfactcfd.LeeFactCFD. " + HttpUtility.HtmlEncode(ex.Message)));
                     myConnection.Close();
                     myConnection.Dispose();
                     this.Response.End();
                 }
                 try
                 {
-                    bool flag3 = System.IO.Directory.Exists(str5);
-                    if (!flag3)
+                    bool existeDir = System.IO.Directory.Exists(dirRutaCertificados);
+                    if (!existeDir)
                     {
-                        write.WriteStr(session + ".No existen la Ruta:" + str5, str13);
+                        write.WriteStr(session + ".No existen la Ruta:" + dirRutaCertificados, rutaLog);
                     }
-                    if (str5 != "" & flag3)
+                    if (dirRutaCertificados != "" & existeDir)
                     {
                         try
                         {
-                            certificadoSelloDigital = CertificadoSelloDigital.CargarDesdeArchivo(str5 + str6, str5 + str7, str8);
+                            certificadoSelloDigital = CertificadoSelloDigital.CargarDesdeArchivo(dirRutaCertificados + certificado, dirRutaCertificados + llavePrivada, passwordCer);
                         }
-                        catch (Exception exception7)
+                        catch (Exception ex)
                         {
-                            write.WriteStr(session + ".Fact. Certificado:", str13);
-                            write.WriteStr(session + "." + str5 + str6, str13);
-                            write.WriteStr(session + "." + str5 + str7, str13);
-                            write.WriteStr(session + ".Error al Leer el Certificado." + exception7.Message, str13);
+                            write.WriteStr(session + ".Fact. Certificado:", rutaLog);
+                            write.WriteStr(session + "." + dirRutaCertificados + certificado, rutaLog);
+                            write.WriteStr(session + "." + dirRutaCertificados + llavePrivada, rutaLog);
+                            write.WriteStr(session + ".Error al Leer el Certificado." + ex.Message, rutaLog);
                             myConnection.Close();
                             myConnection.Dispose();
                             throw;
@@ -270,101 +269,101 @@ namespace NorbeRia
                     }
                     else
                     {
-                        write.WriteStr(session + ".No existen los datos del Certificado para generar El Sello Digital", str13);
+                        write.WriteStr(session + ".No existen los datos del Certificado para generar El Sello Digital", rutaLog);
                         myConnection.Close();
                         myConnection.Dispose();
                         throw new InvalidOperationException("No existen los datos del Certificado para generar El Sello Digital");
                     }
                 }
-                catch (Exception exception8)
+                catch (Exception ex)
                 {
-                    this.Response.Write(str3.Replace("%Error%", "Error al leer el Certificado."));
-                    this.Response.Write(str3.Replace("%Error%", HttpUtility.HtmlEncode(exception8.Message)));
+                    this.Response.Write(patronError.Replace("%Error%", "Error al leer el Certificado."));
+                    this.Response.Write(patronError.Replace("%Error%", HttpUtility.HtmlEncode(ex.Message)));
                     myConnection.Close();
                     myConnection.Dispose();
                     this.Response.End();
                 }
                 if (xml.Version == "3.3")
                 {
-                    comprobante.Serie = str10;
+                    comprobante.Serie = serieFactura;
                     comprobante.Version = "3.3";
-                    comprobante.Folio = str11;
+                    comprobante.Folio = factura;
                 }
                 else
                 {
-                    comprobante2.serie = str10;
-                    comprobante2.version = "3.2";
-                    comprobante2.folio = str11;
+                    comprobanteV32.serie = serieFactura;
+                    comprobanteV32.version = "3.2";
+                    comprobanteV32.folio = factura;
                 }
-                if (scfd.ExisteFolio)
+                if (sacfactcfd.ExisteFolio)
                 {
                     try
                     {
-                        write.WriteStr(session + ".Cancela Comprobante." + str9 + "," + str10 + "," + str11, str13);
-                        Comprobante cancelacion = Comprobante.CargarArchivo(System.IO.Path.Combine(str16, str12));
+                        write.WriteStr(session + ".Cancela Comprobante." + claveOficina + "," + serieFactura + "," + factura, rutaLog);
+                        Comprobante cancelacion = Comprobante.CargarArchivo(System.IO.Path.Combine(folderSalida, documento));
                         System.Net.WebProxy proxy = null;
                         respuesta = eFact.SolicitudCancelacion(licencia, certificadoSelloDigital, cancelacion, "", "02", proxy);
-                        write.WriteStr(session + ".cfdiResultadoSolicitudCancelacion.CodigoError:" + respuesta.CodigoError, str13);
-                        write.WriteStr(session + ".cfdiResultadoSolicitudCancelacion.XmlAcuseSAT:" + respuesta.XmlAcuseSAT, str13);
+                        write.WriteStr(session + ".cfdiResultadoSolicitudCancelacion.CodigoError:" + respuesta.CodigoError, rutaLog);
+                        write.WriteStr(session + ".cfdiResultadoSolicitudCancelacion.XmlAcuseSAT:" + respuesta.XmlAcuseSAT, rutaLog);
                         if (respuesta.CodigoError == "" | respuesta.XmlAcuseSAT != "")
                         {
                             try
                             {
-                                write.WriteStr(session + ".Guarda Acuse.", str13);
-                                System.IO.File.WriteAllText(str16 + str12.Replace(".xml", "Canc.xml"), respuesta.XmlAcuseSAT, System.Text.Encoding.UTF8);
-                                xml.LeeXmlCanc(str16 + str12.Replace(".xml", "Canc.xml"));
-                                write.WriteStr(session + ".Respuesta:" + xml.EstatusUUID, str13);
-                                write.WriteStr(session + ".Acuse guardado.", str13);
+                                write.WriteStr(session + ".Guarda Acuse.", rutaLog);
+                                System.IO.File.WriteAllText(folderSalida + documento.Replace(".xml", "Canc.xml"), respuesta.XmlAcuseSAT, System.Text.Encoding.UTF8);
+                                xml.LeeXmlCanc(folderSalida + documento.Replace(".xml", "Canc.xml"));
+                                write.WriteStr(session + ".Respuesta:" + xml.EstatusUUID, rutaLog);
+                                write.WriteStr(session + ".Acuse guardado.", rutaLog);
                             }
-                            catch (Exception exception10)
+                            catch (Exception ex)
                             {
-                                write.WriteStr(session + ".Error en Acuse: " + exception10.Message, str13);
-                                write.WriteStr(session + ".Xml Acuse: " + respuesta.XmlAcuseSAT, str13);
-                                write.WriteStr(session + ".CodeError:" + respuesta.CodigoError, str13);
+                                write.WriteStr(session + ".Error en Acuse: " + ex.Message, rutaLog);
+                                write.WriteStr(session + ".Xml Acuse: " + respuesta.XmlAcuseSAT, rutaLog);
+                                write.WriteStr(session + ".CodeError:" + respuesta.CodigoError, rutaLog);
                             }
-                            write.WriteStr(session + ".Consulta Estatus SAT.", str13);
+                            write.WriteStr(session + ".Consulta Estatus SAT.", rutaLog);
                             if (respuesta.XmlAcuseSAT.IndexOf("<EstatusUUID>201</EstatusUUID>") != -1)
                             {
-                                write.WriteStr(session + ".Folio Cancelado:" + serie + str15, str13);
-                                write.WriteStr(session + ".--------------------------", str13);
-                                yc.ActualizaFactCCancelacion(str9, str10, str11, myConnection);
-                                if (yc.Error != "")
+                                write.WriteStr(session + ".Folio Cancelado:" + serie + str15, rutaLog);
+                                write.WriteStr(session + ".--------------------------", rutaLog);
+                                sacfactc.ActualizaFactCCancelacion(claveOficina, serieFactura, factura, myConnection);
+                                if (sacfactc.Error != "")
                                 {
-                                    write.WriteStr(session + ".Error. sacfactc.ActualizaFactCCancelacion." + str9 + "," + str10 + "," + str11 + "." + yc.Error, str13);
+                                    write.WriteStr(session + ".Error. sacfactc.ActualizaFactCCancelacion." + claveOficina + "," + serieFactura + "," + factura + "." + sacfactc.Error, rutaLog);
                                 }
-                                scfd.ActualizaFactCFDCancelacion(str9, str10, str11, myConnection);
-                                if (scfd.Error != "")
+                                sacfactcfd.ActualizaFactCFDCancelacion(claveOficina, serieFactura, factura, myConnection);
+                                if (sacfactcfd.Error != "")
                                 {
-                                    write.WriteStr(session + ".Error. sacfactcfd.ActualizaFactCFDCancelacion." + str9 + "," + str10 + "," + str11 + "." + scfd.Error, str13);
+                                    write.WriteStr(session + ".Error. sacfactcfd.ActualizaFactCFDCancelacion." + claveOficina + "," + serieFactura + "," + factura + "." + sacfactcfd.Error, rutaLog);
                                 }
                                 this.LRespuesta.Text = "Se ha cancelado la factura electrónica de forma correcta";
                             }
                             else
                             {
-                                write.WriteStr(session + ".Error al cancelar el comprobante." + xml.EstatusUUID, str13);
+                                write.WriteStr(session + ".Error al cancelar el comprobante." + xml.EstatusUUID, rutaLog);
                                 if (respuesta.XmlAcuseSAT.IndexOf("<EstatusUUID>202</EstatusUUID>") != -1)
                                 {
                                     myConnection.Close();
                                     myConnection.Open();
-                                    write.WriteStr(session + ".Documento ya cancelado.", str13);
-                                    yc.ActualizaFactCCancelacion(str9, str10, str11, myConnection);
-                                    if (yc.Error != "")
+                                    write.WriteStr(session + ".Documento ya cancelado.", rutaLog);
+                                    sacfactc.ActualizaFactCCancelacion(claveOficina, serieFactura, factura, myConnection);
+                                    if (sacfactc.Error != "")
                                     {
-                                        write.WriteStr(session + ".Error. sacfactc.ActualizaFactCCancelacion." + str9 + "," + str10 + "," + str11 + "." + yc.Error, str13);
+                                        write.WriteStr(session + ".Error. sacfactc.ActualizaFactCCancelacion." + claveOficina + "," + serieFactura + "," + factura + "." + sacfactc.Error, rutaLog);
                                     }
-                                    scfd.ActualizaFactCFDCancelacion(str9, str10, str11, myConnection);
-                                    if (scfd.Error != "")
+                                    sacfactcfd.ActualizaFactCFDCancelacion(claveOficina, serieFactura, factura, myConnection);
+                                    if (sacfactcfd.Error != "")
                                     {
-                                        write.WriteStr(session + ".Error. sacfactcfd.ActualizaFactCFDCancelacion." + str9 + "," + str10 + "," + str11 + "." + scfd.Error, str13);
+                                        write.WriteStr(session + ".Error. sacfactcfd.ActualizaFactCFDCancelacion." + claveOficina + "," + serieFactura + "," + factura + "." + sacfactcfd.Error, rutaLog);
                                     }
                                     this.LRespuesta.Text = "Se ha cancelado la factura electrónica de forma correcta";
                                 }
                                 else
                                 {
-                                    write.WriteStr(session + ".No se ha cancelado el coprobante, aun es vigente.", str13);
+                                    write.WriteStr(session + ".No se ha cancelado el coprobante, aun es vigente.", rutaLog);
                                     this.LRespuesta.Text = "CancelaCFDi. Solicitud de cancelación enviada. Consultar en SAT estatus";
                                 }
-                                this.Response.Write(str3.Replace("%Error%", "CancelaCFDi. Solicitud de cancelación enviada. Consultar en SAT estatus"));
+                                this.Response.Write(patronError.Replace("%Error%", "CancelaCFDi. Solicitud de cancelación enviada. Consultar en SAT estatus"));
                                 myConnection.Close();
                                 myConnection.Dispose();
                                 this.Response.End();
@@ -372,7 +371,7 @@ namespace NorbeRia
                         }
                         else
                         {
-                            write.WriteStr(session + ".No se ha cancelado el coprobante, aun es vigente. Error:" + respuesta.CodigoError, str13);
+                            write.WriteStr(session + ".No se ha cancelado el coprobante, aun es vigente. Error:" + respuesta.CodigoError, rutaLog);
                             this.LRespuesta.Text = "CancelaCFDi. El SAT ha contestado con Error: " + respuesta.CodigoError + ". Documento Vigente.";
                         }
                     }
@@ -380,11 +379,11 @@ namespace NorbeRia
                     {
                         throw;
                     }
-                    catch (Exception exception9)
+                    catch (Exception ex)
                     {
-                        write.WriteStr(session + ".Error Cancela Comprobante." + str9 + "," + str10 + "," + str11, str13);
-                        this.Response.Write(str3.Replace("%Error%", "Error al cancelar el Folio Electónico"));
-                        this.Response.Write(str3.Replace("%Error%", HttpUtility.HtmlEncode(exception9.Message)));
+                        write.WriteStr(session + ".Error Cancela Comprobante." + claveOficina + "," + serieFactura + "," + factura, rutaLog);
+                        this.Response.Write(patronError.Replace("%Error%", "Error al cancelar el Folio Electónico"));
+                        this.Response.Write(patronError.Replace("%Error%", HttpUtility.HtmlEncode(ex.Message)));
                         myConnection.Close();
                         myConnection.Dispose();
                         this.Response.End();
@@ -392,15 +391,15 @@ namespace NorbeRia
                 }
                 else
                 {
-                    this.Response.Write(str3.Replace("%Error%", "No existe el Folio del Documento a cancelar"));
+                    this.Response.Write(patronError.Replace("%Error%", "No existe el Folio del Documento a cancelar"));
                 }
                 myConnection.Close();
                 myConnection.Dispose();
-                write.WriteStr(session + ".--------------------------", str13);
+                write.WriteStr(session + ".--------------------------", rutaLog);
                 return;
             }
             this.LDocumento.Text = "0";
-            this.Response.Write(str3.Replace("%Error%", "Datos del Documento vacios"));
+            this.Response.Write(patronError.Replace("%Error%", "Datos del Documento vacios"));
         }
     }
 }
