@@ -193,18 +193,18 @@ CREATE OR REPLACE FUNCTION public.round(double precision, int) RETURNS double pr
             if (kw == "USE")
             {
                 string old = Database;
-                Open(t[1].T);
+                Open(t[1].Text);
                 w.EnvChange(1, Database, old);
                 w.Done(doneTok, more, 0);
                 return;
             }
             if (kw == "CREATE" && t.Count == 3 && TSql.Upper(t[1]) == "DATABASE")
             {
-                Ensure(t[2].T);
+                Ensure(t[2].Text);
                 w.Done(doneTok, more, 0);
                 return;
             }
-            if (kw == "SET" && t.Count > 1 && t[1].K != K.Var || kw == "PRINT" || (kw == "BEGIN" || kw == "COMMIT" || kw == "ROLLBACK") && t.Count <= 3)
+            if (kw == "SET" && t.Count > 1 && t[1].Kind != TokenKind.Var || kw == "PRINT" || (kw == "BEGIN" || kw == "COMMIT" || kw == "ROLLBACK") && t.Count <= 3)
             {
                 w.Done(doneTok, more, 0);
                 return;
@@ -212,9 +212,9 @@ CREATE OR REPLACE FUNCTION public.round(double precision, int) RETURNS double pr
             if (kw == "EXEC" || kw == "EXECUTE")
             {
                 int i = 1;
-                if (t.Count > 2 && t[1].K == K.Var && t[2].Is("=")) i = 3;
-                string name = t[i].T; i++;
-                while (i + 1 < t.Count && t[i].Is(".")) { name += "." + t[i + 1].T; i += 2; }
+                if (t.Count > 2 && t[1].Kind == TokenKind.Var && t[2].Is("=")) i = 3;
+                string name = t[i].Text; i++;
+                while (i + 1 < t.Count && t[i].Is(".")) { name += "." + t[i + 1].Text; i += 2; }
                 var rest = t.Skip(i).ToList();
                 var st = new PgStatement();
                 var args = new List<KeyValuePair<string, string>>();
@@ -226,7 +226,7 @@ CREATE OR REPLACE FUNCTION public.round(double precision, int) RETURNS double pr
                         if (cur.Count > 0)
                         {
                             string pn = null;
-                            if (cur.Count > 2 && cur[0].K == K.Var && cur[1].Is("=")) { pn = cur[0].T.Substring(1); cur = cur.Skip(2).ToList(); }
+                            if (cur.Count > 2 && cur[0].Kind == TokenKind.Var && cur[1].Is("=")) { pn = cur[0].Text.Substring(1); cur = cur.Skip(2).ToList(); }
                             var a = TSql.Translate(cur, (x, y) => { });
                             foreach (var p in a.Params) if (!st.Params.Contains(p)) st.Params.Add(p);
                             string sql = a.Sql;

@@ -9,14 +9,14 @@ using System.Text.RegularExpressions;
 
 namespace SqlServerStandIn
 {
-    enum K { Id, QId, Str, Num, Var, Op, Raw }
+    enum TokenKind { Id, QId, Str, Num, Var, Op, Raw }
 
     class Tok
     {
-        public K K; public string T; public bool Sp;
-        public Tok(K k, string t, bool sp) { K = k; T = t; Sp = sp; }
-        public bool Is(string s) => (K == K.Id || K == K.Op) && string.Equals(T, s, StringComparison.OrdinalIgnoreCase);
-        public string Name => K == K.Id || K == K.QId ? T : null;
+        public TokenKind Kind; public string Text; public bool SpaceBefore;
+        public Tok(TokenKind k, string t, bool sp) { Kind = k; Text = t; SpaceBefore = sp; }
+        public bool Is(string s) => (Kind == TokenKind.Id || Kind == TokenKind.Op) && string.Equals(Text, s, StringComparison.OrdinalIgnoreCase);
+        public string Name => Kind == TokenKind.Id || Kind == TokenKind.QId ? Text : null;
     }
 
     /// <summary>A translated statement: PostgreSQL text with @p0.. placeholders for the T-SQL @names in Params.</summary>
@@ -51,42 +51,42 @@ namespace SqlServerStandIn
                 {
                     i++;
                     while (i < s.Length) { if (s[i] == '\'') { if (At(s, i + 1) == '\'') i += 2; else break; } else i++; }
-                    i++; r.Add(new Tok(K.Str, s.Substring(st, Math.Min(i, s.Length) - st), sp));
+                    i++; r.Add(new Tok(TokenKind.Str, s.Substring(st, Math.Min(i, s.Length) - st), sp));
                 }
                 else if (c == '[' || c == '"')
                 {
                     char close = c == '[' ? ']' : '"';
                     var sb = new StringBuilder(); i++;
                     while (i < s.Length) { if (s[i] == close) { if (At(s, i + 1) == close) { sb.Append(close); i += 2; } else break; } else sb.Append(s[i++]); }
-                    i++; r.Add(new Tok(K.QId, sb.ToString(), sp));
+                    i++; r.Add(new Tok(TokenKind.QId, sb.ToString(), sp));
                 }
                 else if (c == '$' && Regex.Match(s.Substring(i), @"^\$[A-Za-z_]*\$") is Match dm && dm.Success)
                 {
                     int e = s.IndexOf(dm.Value, i + dm.Length, StringComparison.Ordinal);
-                    i = e < 0 ? s.Length : e + dm.Length; r.Add(new Tok(K.Str, s.Substring(st, i - st), sp));
+                    i = e < 0 ? s.Length : e + dm.Length; r.Add(new Tok(TokenKind.Str, s.Substring(st, i - st), sp));
                 }
                 else if (c == '0' && (At(s, i + 1) == 'x' || At(s, i + 1) == 'X'))
                 {
                     i += 2; while (i < s.Length && Uri.IsHexDigit(s[i])) i++;
-                    r.Add(new Tok(K.Raw, "'\\x" + s.Substring(st + 2, i - st - 2) + "'::bytea", sp));
+                    r.Add(new Tok(TokenKind.Raw, "'\\x" + s.Substring(st + 2, i - st - 2) + "'::bytea", sp));
                 }
                 else if (char.IsDigit(c) || (c == '.' && char.IsDigit(At(s, i + 1))))
                 {
                     while (i < s.Length && (char.IsDigit(s[i]) || s[i] == '.')) i++;
                     if (i < s.Length && (s[i] == 'e' || s[i] == 'E') && (char.IsDigit(At(s, i + 1)) || ((At(s, i + 1) == '-' || At(s, i + 1) == '+') && char.IsDigit(At(s, i + 2))))) { i += 2; while (i < s.Length && char.IsDigit(s[i])) i++; }
-                    r.Add(new Tok(K.Num, s.Substring(st, i - st), sp));
+                    r.Add(new Tok(TokenKind.Num, s.Substring(st, i - st), sp));
                 }
                 else if (char.IsLetter(c) || c == '_' || c == '@' || c == '#')
                 {
                     i++;
                     while (i < s.Length && (char.IsLetterOrDigit(s[i]) || s[i] == '_' || s[i] == '@' || s[i] == '#' || s[i] == '$')) i++;
-                    r.Add(new Tok(c == '@' ? K.Var : K.Id, s.Substring(st, i - st), sp));
+                    r.Add(new Tok(c == '@' ? TokenKind.Var : TokenKind.Id, s.Substring(st, i - st), sp));
                 }
                 else
                 {
                     string two = i + 1 < s.Length ? s.Substring(i, 2) : "";
                     int n = two == "<=" || two == ">=" || two == "<>" || two == "!=" || two == "||" || two == "::" ? 2 : 1;
-                    r.Add(new Tok(K.Op, s.Substring(i, n), sp)); i += n;
+                    r.Add(new Tok(TokenKind.Op, s.Substring(i, n), sp)); i += n;
                 }
                 sp = false;
             }
@@ -110,7 +110,7 @@ namespace SqlServerStandIn
                     if (t.Is("(")) depth++;
                     if (t.Is(")")) depth--;
                     if (depth == 0 && t.Is(";")) { if (cur.Count > 0) res.Add(cur); cur = new List<Tok>(); body = 0; continue; }
-                    if (depth == 0 && t.K == K.Id && cur.Count > 0 && StartsNew(t.T.ToUpperInvariant(), cur[body], toks[i - 1]))
+                    if (depth == 0 && t.Kind == TokenKind.Id && cur.Count > 0 && StartsNew(t.Text.ToUpperInvariant(), cur[body], toks[i - 1]))
                     {
                         if (Upper(cur[0]) == "IF" && body == 0) body = cur.Count;
                         else { res.Add(cur); cur = new List<Tok>(); body = 0; }
@@ -124,7 +124,7 @@ namespace SqlServerStandIn
 
         static bool StartsNew(string kw, Tok head, Tok prev)
         {
-            string first = head.K == K.Id ? head.T.ToUpperInvariant() : "";
+            string first = head.Kind == TokenKind.Id ? head.Text.ToUpperInvariant() : "";
             if (prev.Is("ON") || prev.Is("FOR")) return false;
             switch (kw)
             {
@@ -141,17 +141,17 @@ namespace SqlServerStandIn
             }
         }
 
-        public static string Upper(Tok t) => t.K == K.Id ? t.T.ToUpperInvariant() : "";
+        public static string Upper(Tok t) => t.Kind == TokenKind.Id ? t.Text.ToUpperInvariant() : "";
 
         public static string Render(IEnumerable<Tok> toks)
         {
             var sb = new StringBuilder();
             foreach (var t in toks)
             {
-                if (t.Sp && sb.Length > 0) sb.Append(' ');
-                if (t.K == K.QId)
-                    sb.Append(Regex.IsMatch(t.T, "^[A-Za-z_][A-Za-z0-9_]*$") && !Reserved.Contains(t.T.ToLowerInvariant()) ? t.T : "\"" + t.T.ToLowerInvariant().Replace("\"", "\"\"") + "\"");
-                else sb.Append(t.T);
+                if (t.SpaceBefore && sb.Length > 0) sb.Append(' ');
+                if (t.Kind == TokenKind.QId)
+                    sb.Append(Regex.IsMatch(t.Text, "^[A-Za-z_][A-Za-z0-9_]*$") && !Reserved.Contains(t.Text.ToLowerInvariant()) ? t.Text : "\"" + t.Text.ToLowerInvariant().Replace("\"", "\"\"") + "\"");
+                else sb.Append(t.Text);
             }
             return sb.ToString();
         }
@@ -160,7 +160,7 @@ namespace SqlServerStandIn
         public static PgStatement Translate(List<Tok> toks, Action<string, string> names)
         {
             var st = new PgStatement();
-            foreach (var t in toks) if (t.Name != null && !st.Spelling.ContainsKey(t.T.ToLowerInvariant())) st.Spelling[t.T.ToLowerInvariant()] = t.T;
+            foreach (var t in toks) if (t.Name != null && !st.Spelling.ContainsKey(t.Text.ToLowerInvariant())) st.Spelling[t.Text.ToLowerInvariant()] = t.Text;
             toks = new List<Tok>(toks);
             if (Upper(toks[0]) == "IF")
             {
@@ -172,7 +172,7 @@ namespace SqlServerStandIn
                 st.Sql = "DO " + tag + " BEGIN " + body + " END " + tag;
                 return st;
             }
-            if (Upper(toks[0]) == "DELETE" && toks.Count > 1 && Upper(toks[1]) != "FROM") toks.Insert(1, new Tok(K.Id, "FROM", true));
+            if (Upper(toks[0]) == "DELETE" && toks.Count > 1 && Upper(toks[1]) != "FROM") toks.Insert(1, new Tok(TokenKind.Id, "FROM", true));
             if ((Upper(toks[0]) == "CREATE" || Upper(toks[0]) == "ALTER") && toks.Count > 2 && Upper(toks[1]) == "TABLE") Ddl(toks, names);
             st.Sql = Render(X(toks, st));
             return st;
@@ -184,7 +184,7 @@ namespace SqlServerStandIn
             int open = t.FindIndex(x => x.Is("("));
             if (Upper(t[0]) == "CREATE" && open > 0)
             {
-                names(t[open - 1].T.ToLowerInvariant(), t[open - 1].T);
+                names(t[open - 1].Text.ToLowerInvariant(), t[open - 1].Text);
                 int end = Match(t, open);
                 int start = open + 1;
                 for (int i = open + 1; i <= end; i++)
@@ -211,17 +211,17 @@ namespace SqlServerStandIn
         static int Column(List<Tok> t, int at, Action<string, string> names)
         {
             if (t[at].Name == null || NotColumns.Contains(Upper(t[at])) || at + 1 >= t.Count || t[at + 1].Name == null) return 0;
-            names(t[at].T.ToLowerInvariant(), t[at].T);
+            names(t[at].Text.ToLowerInvariant(), t[at].Text);
             int n = 1; var args = new List<string>();
             if (at + 2 < t.Count && t[at + 2].Is("("))
             {
                 int e = Match(t, at + 2);
-                args = t.GetRange(at + 3, e - at - 3).Where(x => !x.Is(",")).Select(x => x.T).ToList();
+                args = t.GetRange(at + 3, e - at - 3).Where(x => !x.Is(",")).Select(x => x.Text).ToList();
                 n = e - at;
             }
-            string pg = MapType(t[at + 1].T, args);
+            string pg = MapType(t[at + 1].Text, args);
             t.RemoveRange(at + 1, n);
-            t.Insert(at + 1, new Tok(K.Raw, pg, true));
+            t.Insert(at + 1, new Tok(TokenKind.Raw, pg, true));
             return 1 - n;
         }
 
@@ -270,7 +270,7 @@ namespace SqlServerStandIn
             return r;
         }
 
-        static Tok Raw(string s, bool sp = true) => new Tok(K.Raw, s, sp);
+        static Tok Raw(string s, bool sp = true) => new Tok(TokenKind.Raw, s, sp);
 
         /// <summary>The rewriting pass over one level of tokens (groups in parentheses recurse).</summary>
         static List<Tok> X(List<Tok> t, PgStatement st)
@@ -287,29 +287,29 @@ namespace SqlServerStandIn
                     if (o.Count > 0 && (o[o.Count - 1].Is("KEY") || o[o.Count - 1].Is("UNIQUE"))) inner = inner.Where(x => !x.Is("ASC") && !x.Is("DESC")).ToList();
                     o.Add(k); o.AddRange(X(inner, st)); o.Add(t[j]); i = j; continue;
                 }
-                if (k.K == K.Var)
+                if (k.Kind == TokenKind.Var)
                 {
-                    string u0 = k.T.ToUpperInvariant();
-                    if (u0 == "@@IDENTITY") { o.Add(Raw("lastval()", k.Sp)); continue; }
+                    string u0 = k.Text.ToUpperInvariant();
+                    if (u0 == "@@IDENTITY") { o.Add(Raw("lastval()", k.SpaceBefore)); continue; }
                     if (u0.StartsWith("@@")) { o.Add(k); continue; }
-                    string p = k.T.ToLowerInvariant();
+                    string p = k.Text.ToLowerInvariant();
                     int n = st.Params.IndexOf(p);
                     if (n < 0) { n = st.Params.Count; st.Params.Add(p); }
-                    o.Add(Raw("@p" + n, k.Sp)); continue;
+                    o.Add(Raw("@p" + n, k.SpaceBefore)); continue;
                 }
-                if (k.K != K.Id) { o.Add(k); continue; }
-                string u = k.T.ToUpperInvariant();
+                if (k.Kind != TokenKind.Id) { o.Add(k); continue; }
+                string u = k.Text.ToUpperInvariant();
                 bool call = i + 1 < t.Count && t[i + 1].Is("(");
                 if (u == "TOP" && o.Count > 0 && (o[o.Count - 1].Is("SELECT") || o[o.Count - 1].Is("DISTINCT")))
                 {
                     if (call) { int j = Match(t, i + 1); limit = Render(X(t.GetRange(i + 2, j - i - 2), st)); i = j; }
-                    else { limit = t[i + 1].T; i++; }
+                    else { limit = t[i + 1].Text; i++; }
                     if (i + 1 < t.Count && t[i + 1].Is("PERCENT")) i++;
                     continue;
                 }
                 if (u == "CLUSTERED" || u == "NONCLUSTERED") continue;
                 if (u == "TEXTIMAGE_ON") { i++; continue; }
-                if (u == "ON" && i + 1 < t.Count && t[i + 1].Name != null && t[i + 1].T.Equals("PRIMARY", StringComparison.OrdinalIgnoreCase)
+                if (u == "ON" && i + 1 < t.Count && t[i + 1].Name != null && t[i + 1].Text.Equals("PRIMARY", StringComparison.OrdinalIgnoreCase)
                     && !(i + 2 < t.Count && t[i + 2].Is("KEY"))) { i++; continue; }
                 if (u == "WITH" && call)
                 {
@@ -318,7 +318,7 @@ namespace SqlServerStandIn
                 }
                 if (u == "IDENTITY")
                 {
-                    o.Add(Raw("GENERATED BY DEFAULT AS IDENTITY", k.Sp));
+                    o.Add(Raw("GENERATED BY DEFAULT AS IDENTITY", k.SpaceBefore));
                     if (call) i = Match(t, i + 1);
                     continue;
                 }
@@ -347,7 +347,7 @@ namespace SqlServerStandIn
                             string type = TypeOf(a[0]); string e = Render(X(a[1], st));
                             if (a.Count > 2)
                             {
-                                string len = a[0].Count > 1 && a[0][1].Is("(") ? a[0][2].T : null;
+                                string len = a[0].Count > 1 && a[0][1].Is("(") ? a[0][2].Text : null;
                                 rep = "public.tsql_conv(" + e + ", " + Render(X(a[2], st)) + ")";
                                 if (type.StartsWith("char") || type.StartsWith("varchar")) rep = "CAST(" + rep + " AS varchar" + (len != null && !len.Equals("max", StringComparison.OrdinalIgnoreCase) ? "(" + len + ")" : "") + ")";
                                 else rep = "CAST(" + rep + " AS " + type + ")";
@@ -356,14 +356,14 @@ namespace SqlServerStandIn
                             break;
                         }
                     case "DATEADD": case "DATEDIFF":
-                        rep = "public." + u.ToLowerInvariant() + "('" + a[0][0].T.ToLowerInvariant() + "', " + Render(X(a[1], st)) + ", " + Render(X(a[2], st)) + ")"; break;
+                        rep = "public." + u.ToLowerInvariant() + "('" + a[0][0].Text.ToLowerInvariant() + "', " + Render(X(a[1], st)) + ", " + Render(X(a[2], st)) + ")"; break;
                     case "DATEPART":
-                        rep = "CAST(date_part('" + DatePart(a[0][0].T) + "', " + Render(X(a[1], st)) + ") AS int)"; break;
+                        rep = "CAST(date_part('" + DatePart(a[0][0].Text) + "', " + Render(X(a[1], st)) + ") AS int)"; break;
                     case "YEAR": case "MONTH": case "DAY":
                         rep = "CAST(date_part('" + u.ToLowerInvariant() + "', " + Render(X(a[0], st)) + ") AS int)"; break;
                 }
                 if (rep == null) { o.Add(k); continue; }
-                o.Add(Raw(rep, k.Sp)); i = close;
+                o.Add(Raw(rep, k.SpaceBefore)); i = close;
             }
             if (limit != null) { o.Add(Raw("LIMIT")); o.Add(Raw(limit)); }
             return o;
@@ -386,8 +386,8 @@ namespace SqlServerStandIn
 
         static string TypeOf(List<Tok> t)
         {
-            var args = t.Count > 1 && t[1].Is("(") ? t.Skip(2).Take(t.Count - 3).Where(x => !x.Is(",")).Select(x => x.T).ToList() : new List<string>();
-            return MapType(t[0].T, args);
+            var args = t.Count > 1 && t[1].Is("(") ? t.Skip(2).Take(t.Count - 3).Where(x => !x.Is(",")).Select(x => x.Text).ToList() : new List<string>();
+            return MapType(t[0].Text, args);
         }
     }
 }
