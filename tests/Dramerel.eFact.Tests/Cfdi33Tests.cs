@@ -74,7 +74,7 @@ namespace Dramerel.eFact.Tests
             c.GuardarArchivo(Path.Combine(dir, "a1b.xml"), true);
             Assert.DoesNotContain("Retenciones", File.ReadAllText(Path.Combine(dir, "a1b.xml")));
             Assert.Equal(c.CadenaOriginal, SDK.CFDI.Comprobante.CargarArchivo(Path.Combine(dir, "a1b.xml")).CadenaOriginal);
-            SDK.eFact.GenerarQC(c, Path.Combine(dir, "a1.BMP"), (SDK.FormatoQR)2);
+            SDK.eFact.GenerarQC(c, Path.Combine(dir, "a1.BMP"), SDK.FormatoQR.BMP);
             Assert.Equal("?re=EKU9003173C9&rr=XAXX010101000&tt=0000000116.000000&id=AD662D33-6934-459C-A128-BDF0393E0F44", Cfdi40Tests.Qr(Path.Combine(dir, "a1.BMP")));
             Directory.Delete(dir, true);
         }
