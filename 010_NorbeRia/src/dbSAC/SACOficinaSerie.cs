@@ -97,23 +97,23 @@ namespace NorbeRia.dbSAC
             int i = 0;
             try
             {
-                SqlDataReader TmpDataTable1 = null;
-                SqlCommand Tmp1 = new SqlCommand("Select FacturaCFD + 1 As FacturaCFD From SACOficinaSerie Where Oficina = @Oficina  And Serie = @Serie", Coneccion);
-                Tmp1.Parameters.AddWithValue("@Oficina", Oficina ?? "");
-                Tmp1.Parameters.AddWithValue("@Serie", Serie ?? "");
-                TmpDataTable1 = Tmp1.ExecuteReader();
-                if (TmpDataTable1.HasRows)
+                SqlDataReader reader = null;
+                SqlCommand command = new SqlCommand("Select FacturaCFD + 1 As FacturaCFD From SACOficinaSerie Where Oficina = @Oficina  And Serie = @Serie", Coneccion);
+                command.Parameters.AddWithValue("@Oficina", Oficina ?? "");
+                command.Parameters.AddWithValue("@Serie", Serie ?? "");
+                reader = command.ExecuteReader();
+                if (reader.HasRows)
                 {
-                    TmpDataTable1.Read();
+                    reader.Read();
                     // This cast throws if FacturaCFD is NULL, because NULL + 1 is NULL. The catch
                     // then turns that into 0 and sets Error.
-                    i = (int)TmpDataTable1["FacturaCFD"];
+                    i = (int)reader["FacturaCFD"];
                 }
                 else
                 {
                     i = 0;
                 }
-                TmpDataTable1.Close();
+                reader.Close();
                 return i;
             }
             catch (Exception e)
@@ -151,9 +151,9 @@ namespace NorbeRia.dbSAC
                 SqlUpdateP = SqlUpdate;
                 SqlCommand SqlCmd;
                 SqlCmd = new SqlCommand(SqlUpdate, Coneccion);
-                SqlDataReader TmpDataTable1 = null;
-                SqlCommand Tmp1 = new SqlCommand();
-                SqlCommand Tmp2 = new SqlCommand("", Coneccion);
+                SqlDataReader reader = null;
+                SqlCommand command = new SqlCommand();
+                SqlCommand commandFolio = new SqlCommand("", Coneccion);
                 // If the sale row does not exist, HasRows stays false and the method sets Error
                 // and returns 0.
                 while (Contar > 1)
@@ -169,59 +169,59 @@ namespace NorbeRia.dbSAC
                     // The subquery reads FolioFactura at update time. If the office and series do
                     // not match, NumFac becomes NULL and the cast below throws.
                     SqlCmd.ExecuteNonQuery();
-                    TmpDataTable1 = null;
-                    Tmp1 = new SqlCommand("Select NumFac From SACConsolidaVtaC " +
+                    reader = null;
+                    command = new SqlCommand("Select NumFac From SACConsolidaVtaC " +
                                                             " Where Sucursal = @Sucursal " +
                                                             "   And Caja = @Caja " +
                                                             "   And CorteD = @CorteD " +
                                                             "   And CorteT = @CorteT " +
                                                             "   And Venta = @Venta", Coneccion);
-                    Tmp1.Parameters.AddWithValue("@Sucursal", Sucursal ?? "");
-                    Tmp1.Parameters.AddWithValue("@Caja", Caja ?? "");
-                    Tmp1.Parameters.AddWithValue("@CorteD", CorteD ?? "");
-                    Tmp1.Parameters.AddWithValue("@CorteT", CorteT ?? "");
-                    Tmp1.Parameters.AddWithValue("@Venta", Venta ?? "");
-                    TmpDataTable1 = Tmp1.ExecuteReader();
-                    if (TmpDataTable1.HasRows)
+                    command.Parameters.AddWithValue("@Sucursal", Sucursal ?? "");
+                    command.Parameters.AddWithValue("@Caja", Caja ?? "");
+                    command.Parameters.AddWithValue("@CorteD", CorteD ?? "");
+                    command.Parameters.AddWithValue("@CorteT", CorteT ?? "");
+                    command.Parameters.AddWithValue("@Venta", Venta ?? "");
+                    reader = command.ExecuteReader();
+                    if (reader.HasRows)
                     {
-                        TmpDataTable1.Read();
-                        i = (int)TmpDataTable1["NumFac"];
-                        TmpDataTable1.Close();
+                        reader.Read();
+                        i = (int)reader["NumFac"];
+                        reader.Close();
                         // The counter is set to the number just taken, not incremented again. For
                         // example, if FolioFactura is 120, the sale gets 121 and FolioFactura
                         // becomes 121. If 121 is already used, the next pass gives 122.
-                        Tmp2 = new SqlCommand("Update SACOficinaSerie  Set FolioFactura = " + i.ToString() +
+                        commandFolio = new SqlCommand("Update SACOficinaSerie  Set FolioFactura = " + i.ToString() +
                                                               " Where Oficina = @Oficina " +
                                                               "   And Serie = @Serie ", Coneccion);
-                        Tmp2.Parameters.AddWithValue("@Oficina", Oficina ?? "");
-                        Tmp2.Parameters.AddWithValue("@Serie", Serie ?? "");
-                        Tmp2.ExecuteNonQuery();
+                        commandFolio.Parameters.AddWithValue("@Oficina", Oficina ?? "");
+                        commandFolio.Parameters.AddWithValue("@Serie", Serie ?? "");
+                        commandFolio.ExecuteNonQuery();
 
                         // This count covers every series, not just this one. A number used in any
                         // other series therefore forces another pass and skips ahead.
-                        Tmp2 = new SqlCommand("Select Count(*) As NumRows From SACConsolidaVtaC Where NumFac = '" + i.ToString() + "'", Coneccion);
+                        commandFolio = new SqlCommand("Select Count(*) As NumRows From SACConsolidaVtaC Where NumFac = '" + i.ToString() + "'", Coneccion);
 
-                        TmpDataTable1 = Tmp2.ExecuteReader();
-                        if (TmpDataTable1.HasRows)
+                        reader = commandFolio.ExecuteReader();
+                        if (reader.HasRows)
                         {
-                            TmpDataTable1.Read();
-                            if ((int)TmpDataTable1["NumRows"] == 1)
+                            reader.Read();
+                            if ((int)reader["NumRows"] == 1)
                             {
                                 Contar = 1;
                             }
-                            TmpDataTable1.Close();
+                            reader.Close();
                         }
                         
                     }
                     else
                     {
-                        TmpDataTable1.Close();
+                        reader.Close();
                         Error = "Error.Venta no encontrada.";
                         return 0;
                     }
                 }
                 // The reader was already closed inside the loop. Closing it again has no effect.
-                TmpDataTable1.Close();
+                reader.Close();
                 return i;
             }
             catch (Exception e)
@@ -257,9 +257,9 @@ namespace NorbeRia.dbSAC
                 SqlUpdateP = SqlUpdate;
                 SqlCommand SqlCmd;
                 SqlCmd = new SqlCommand(SqlUpdate, Coneccion);
-                SqlDataReader TmpDataTable1 = null;
-                SqlCommand Tmp1 = new SqlCommand();
-                SqlCommand Tmp2 = new SqlCommand("", Coneccion);
+                SqlDataReader reader = null;
+                SqlCommand command = new SqlCommand();
+                SqlCommand commandFolio = new SqlCommand("", Coneccion);
                 while (Contar > 1)
                 {
                     SqlCmd = new SqlCommand(SqlUpdate, Coneccion);
@@ -274,57 +274,57 @@ namespace NorbeRia.dbSAC
                     SqlCmd.Parameters.AddWithValue("@CorteT", CorteT ?? "");
                     SqlCmd.Parameters.AddWithValue("@Venta", Venta ?? "");
                     SqlCmd.ExecuteNonQuery();
-                    TmpDataTable1 = null;
-                    Tmp1 = new SqlCommand("Select NumFac From SACConsolidaVtaC " +
+                    reader = null;
+                    command = new SqlCommand("Select NumFac From SACConsolidaVtaC " +
                                                             " Where Sucursal = @Sucursal " +
                                                             "   And Caja = @Caja " +
                                                             "   And CorteD = @CorteD " +
                                                             "   And CorteT = @CorteT " +
                                                             "   And Venta = @Venta", Coneccion);
-                    Tmp1.Parameters.AddWithValue("@Sucursal", Sucursal ?? "");
-                    Tmp1.Parameters.AddWithValue("@Caja", Caja ?? "");
-                    Tmp1.Parameters.AddWithValue("@CorteD", CorteD ?? "");
-                    Tmp1.Parameters.AddWithValue("@CorteT", CorteT ?? "");
-                    Tmp1.Parameters.AddWithValue("@Venta", Venta ?? "");
-                    TmpDataTable1 = Tmp1.ExecuteReader();
-                    if (TmpDataTable1.HasRows)
+                    command.Parameters.AddWithValue("@Sucursal", Sucursal ?? "");
+                    command.Parameters.AddWithValue("@Caja", Caja ?? "");
+                    command.Parameters.AddWithValue("@CorteD", CorteD ?? "");
+                    command.Parameters.AddWithValue("@CorteT", CorteT ?? "");
+                    command.Parameters.AddWithValue("@Venta", Venta ?? "");
+                    reader = command.ExecuteReader();
+                    if (reader.HasRows)
                     {
-                        TmpDataTable1.Read();
-                        i = (int)TmpDataTable1["NumFac"];
-                        TmpDataTable1.Close();
+                        reader.Read();
+                        i = (int)reader["NumFac"];
+                        reader.Close();
                         SerieUpdate = "Update SACOficinaSerie  Set FolioFactura = " + i.ToString() +
                                                               " Where Oficina = @Oficina " +
                                                               "   And Serie = @Serie ";
-                        Tmp2 = new SqlCommand(SerieUpdate, Coneccion);
-                        Tmp2.Parameters.AddWithValue("@Oficina", Oficina ?? "");
-                        Tmp2.Parameters.AddWithValue("@Serie", Serie ?? "");
-                        Tmp2.ExecuteNonQuery();
+                        commandFolio = new SqlCommand(SerieUpdate, Coneccion);
+                        commandFolio.Parameters.AddWithValue("@Oficina", Oficina ?? "");
+                        commandFolio.Parameters.AddWithValue("@Serie", Serie ?? "");
+                        commandFolio.ExecuteNonQuery();
 
                         // Filtering by SerieCFD here must use the same text written in the update
                         // above, or the count never reaches 1.
-                        Tmp2 = new SqlCommand("Select Count(*) As NumRows From SACConsolidaVtaC Where SerieCFD = @SerieCFD And NumFac = '" + i.ToString() + "'", Coneccion);
-                        Tmp2.Parameters.AddWithValue("@SerieCFD", Oficina + Serie);
+                        commandFolio = new SqlCommand("Select Count(*) As NumRows From SACConsolidaVtaC Where SerieCFD = @SerieCFD And NumFac = '" + i.ToString() + "'", Coneccion);
+                        commandFolio.Parameters.AddWithValue("@SerieCFD", Oficina + Serie);
 
-                        TmpDataTable1 = Tmp2.ExecuteReader();
-                        if (TmpDataTable1.HasRows)
+                        reader = commandFolio.ExecuteReader();
+                        if (reader.HasRows)
                         {
-                            TmpDataTable1.Read();
-                            if ((int)TmpDataTable1["NumRows"] == 1)
+                            reader.Read();
+                            if ((int)reader["NumRows"] == 1)
                             {
                                 Contar = 1;
                             }
-                            TmpDataTable1.Close();
+                            reader.Close();
                         }
 
                     }
                     else
                     {
-                        TmpDataTable1.Close();
+                        reader.Close();
                         Error = "Error.Venta no encontrada.";
                         return 0;
                     }
                 }
-                TmpDataTable1.Close();
+                reader.Close();
                 return i;
             }
             catch (Exception e)
@@ -350,70 +350,70 @@ namespace NorbeRia.dbSAC
                 // R is prefixed on every call, so each call on the same instance adds
                 // DirectorioDefault to R again.
                 R = Ruta + R;
-                SqlDataReader TmpDataTable1 = null;
-                SqlCommand Tmp1 = new SqlCommand("Select * From SACOficinaSerie " +
+                SqlDataReader reader = null;
+                SqlCommand command = new SqlCommand("Select * From SACOficinaSerie " +
                        " Where Oficina = @Oficina " +
                        "  And Serie = @Serie", Coneccion);
-                Tmp1.Parameters.AddWithValue("@Oficina", Oficina ?? "");
-                Tmp1.Parameters.AddWithValue("@Serie", Serie ?? "");
-                TmpDataTable1 = Tmp1.ExecuteReader();
+                command.Parameters.AddWithValue("@Oficina", Oficina ?? "");
+                command.Parameters.AddWithValue("@Serie", Serie ?? "");
+                reader = command.ExecuteReader();
 
-                if (TmpDataTable1.HasRows)
+                if (reader.HasRows)
                 {
-                    TmpDataTable1.Read();
+                    reader.Read();
                     // RFC is stored without dashes or spaces, for example "ABC-123 45" becomes
                     // "ABC12345".
-                    RFC = eb.qeb(TmpDataTable1["RFC"].ToString());
+                    RFC = eb.qeb(reader["RFC"].ToString());
                     RFC = RFC.Replace("-", "");
                     RFC = RFC.Replace(" ", "");
-                    Emisor = eb.qeb(TmpDataTable1["Emisor"].ToString());
-                    Calle = eb.qeb(TmpDataTable1["Calle"].ToString());
-                    NumExterior = eb.qeb(TmpDataTable1["NumExterior"].ToString());
-                    NumInterior = eb.qeb(TmpDataTable1["NumInterior"].ToString());
-                    Colonia = eb.qeb(TmpDataTable1["Colonia"].ToString());
-                    Municipio = eb.qeb(TmpDataTable1["Municipio"].ToString());
-                    Ciudad = eb.qeb(TmpDataTable1["Ciudad"].ToString());
-                    Estado = eb.qeb(TmpDataTable1["Estado"].ToString());
-                    Pais = eb.qeb(TmpDataTable1["Pais"].ToString());
-                    CP = eb.qeb(TmpDataTable1["CP"].ToString());
-                    Telefono = eb.qeb(TmpDataTable1["Telefono"].ToString());
-                    Email = eb.qeb(TmpDataTable1["Email"].ToString());
-                    Web = eb.qeb(TmpDataTable1["PaginaWeb"].ToString());
-                    Calle1 = eb.qeb(TmpDataTable1["Calle1"].ToString());
-                    NumExterior1 = eb.qeb(TmpDataTable1["NumExterior1"].ToString());
-                    NumInterior1 = eb.qeb(TmpDataTable1["NumInterior1"].ToString());
-                    Colonia1 = eb.qeb(TmpDataTable1["Colonia1"].ToString());
-                    Municipio1 = eb.qeb(TmpDataTable1["Municipio1"].ToString());
-                    Ciudad1 = eb.qeb(TmpDataTable1["Ciudad1"].ToString());
-                    Estado1 = eb.qeb(TmpDataTable1["Estado1"].ToString());
-                    Pais1 = eb.qeb(TmpDataTable1["Pais1"].ToString());
-                    CP1 = eb.qeb(TmpDataTable1["CP1"].ToString());
-                    Telefono1 = eb.qeb(TmpDataTable1["Telefono1"].ToString());
-                    Email1 = eb.qeb(TmpDataTable1["Email1"].ToString());
-                    Web1 = eb.qeb(TmpDataTable1["PaginaWeb1"].ToString());
+                    Emisor = eb.qeb(reader["Emisor"].ToString());
+                    Calle = eb.qeb(reader["Calle"].ToString());
+                    NumExterior = eb.qeb(reader["NumExterior"].ToString());
+                    NumInterior = eb.qeb(reader["NumInterior"].ToString());
+                    Colonia = eb.qeb(reader["Colonia"].ToString());
+                    Municipio = eb.qeb(reader["Municipio"].ToString());
+                    Ciudad = eb.qeb(reader["Ciudad"].ToString());
+                    Estado = eb.qeb(reader["Estado"].ToString());
+                    Pais = eb.qeb(reader["Pais"].ToString());
+                    CP = eb.qeb(reader["CP"].ToString());
+                    Telefono = eb.qeb(reader["Telefono"].ToString());
+                    Email = eb.qeb(reader["Email"].ToString());
+                    Web = eb.qeb(reader["PaginaWeb"].ToString());
+                    Calle1 = eb.qeb(reader["Calle1"].ToString());
+                    NumExterior1 = eb.qeb(reader["NumExterior1"].ToString());
+                    NumInterior1 = eb.qeb(reader["NumInterior1"].ToString());
+                    Colonia1 = eb.qeb(reader["Colonia1"].ToString());
+                    Municipio1 = eb.qeb(reader["Municipio1"].ToString());
+                    Ciudad1 = eb.qeb(reader["Ciudad1"].ToString());
+                    Estado1 = eb.qeb(reader["Estado1"].ToString());
+                    Pais1 = eb.qeb(reader["Pais1"].ToString());
+                    CP1 = eb.qeb(reader["CP1"].ToString());
+                    Telefono1 = eb.qeb(reader["Telefono1"].ToString());
+                    Email1 = eb.qeb(reader["Email1"].ToString());
+                    Web1 = eb.qeb(reader["PaginaWeb1"].ToString());
                     // LugarExpedicion is taken from the second address's postal code (CP1).
                     // LugarExpedicionG below comes from the first one (CP).
-                    LugarExpedicion = eb.qeb(TmpDataTable1["CP1"].ToString());
-                    RegimenFiscal_L = TmpDataTable1["RegimenFiscal"].ToString();
-                    RegimenFiscal = TmpDataTable1["RegimenFiscalClave"].ToString();
-                    CFDDirectorio        =	eb.qeb(TmpDataTable1["CFDDirectorio"].ToString()); 
-                    CFDFolderSalida = eb.qeb(TmpDataTable1["CFDPathDirFormatosSalida"].ToString());
-                    CFDCertificado		=	eb.qeb(TmpDataTable1["CFDCertificado"].ToString());
-                    CFDLlavePrivada		=	eb.qeb(TmpDataTable1["CFDLlavePrivada"].ToString());
-                    CFDCertificadoPass	=	eb.qeb(TmpDataTable1["CFDLlavePrivadaPass"].ToString());
-                    UbicacionXSL		=	CFDDirectorio + TmpDataTable1["CFDxsl"].ToString();
-                    NombreXsl	= TmpDataTable1["CFDxsl"].ToString();	    
+                    LugarExpedicion = eb.qeb(reader["CP1"].ToString());
+                    RegimenFiscal_L = reader["RegimenFiscal"].ToString();
+                    RegimenFiscal = reader["RegimenFiscalClave"].ToString();
+                    CFDDirectorio        =	eb.qeb(reader["CFDDirectorio"].ToString()); 
+                    CFDFolderSalida = eb.qeb(reader["CFDPathDirFormatosSalida"].ToString());
+                    CFDCertificado		=	eb.qeb(reader["CFDCertificado"].ToString());
+                    CFDLlavePrivada		=	eb.qeb(reader["CFDLlavePrivada"].ToString());
+                    CFDCertificadoPass	=	eb.qeb(reader["CFDLlavePrivadaPass"].ToString());
+                    UbicacionXSL		=	CFDDirectorio + reader["CFDxsl"].ToString();
+                    NombreXsl	= reader["CFDxsl"].ToString();	    
                 
-                    PACUsuario	=	TmpDataTable1["UsernamePac"].ToString();	
-                    PACContraseña =	TmpDataTable1["PasswordPac"].ToString();	
+                    PACUsuario	=	reader["UsernamePac"].ToString();	
+                    PACContraseña =	reader["PasswordPac"].ToString();	
                     // These casts throw on NULL columns. The catch then sets Error after some
                     // fields have already been filled.
-                    ModoPrueba		= (bool)TmpDataTable1["ModoPrueba"];
-                    DiferenciaHoras = (int)TmpDataTable1["DiferenciaHoras"];
+                    ModoPrueba		= (bool)reader["ModoPrueba"];
+                    DiferenciaHoras = (int)reader["DiferenciaHoras"];
 
-                    LugarExpedicionG =  eb.qeb(TmpDataTable1["CP"].ToString());
+                    LugarExpedicionG =  eb.qeb(reader["CP"].ToString());
 
-                    TmpDataTable1.Close();
+                    reader.Close();
                     // FolioFactura is an int, so building it into the text cannot change the
                     // query's shape.
                     Sql = "Select * From SACOficinaSerieF " +
@@ -422,24 +422,24 @@ namespace NorbeRia.dbSAC
                          "   And FolioInicial <= " + FolioFactura.ToString() +
                          "   And FolioFinal >= " + FolioFactura.ToString();
 
-                    SqlDataReader TmpDataTable2 = null;
-                    SqlCommand Tmp2 = new SqlCommand(Sql, Coneccion);
-                    Tmp2.Parameters.AddWithValue("@Oficina", Oficina ?? "");
-                    Tmp2.Parameters.AddWithValue("@Serie", Serie ?? "");
-                    TmpDataTable2 = Tmp2.ExecuteReader();
+                    SqlDataReader readerFolio = null;
+                    SqlCommand commandFolio = new SqlCommand(Sql, Coneccion);
+                    commandFolio.Parameters.AddWithValue("@Oficina", Oficina ?? "");
+                    commandFolio.Parameters.AddWithValue("@Serie", Serie ?? "");
+                    readerFolio = commandFolio.ExecuteReader();
 
                     // When no range covers the folio, FolioInicial, FolioFinal and CFDLicencia
                     // keep their earlier values and Error stays empty. Callers cannot tell this
                     // case apart from a match.
-                    if (TmpDataTable2.HasRows)
+                    if (readerFolio.HasRows)
                     {
-                        TmpDataTable2.Read();
-                        FolioInicial = (int)TmpDataTable2["FolioInicial"];
-                        FolioFinal = (int)TmpDataTable2["FolioFinal"];
-                        CFDLicencia = TmpDataTable2["Llave"].ToString();
+                        readerFolio.Read();
+                        FolioInicial = (int)readerFolio["FolioInicial"];
+                        FolioFinal = (int)readerFolio["FolioFinal"];
+                        CFDLicencia = readerFolio["Llave"].ToString();
                         Aviso = "";
                     }
-                    TmpDataTable2.Close();
+                    readerFolio.Close();
                 }
                 else
                 {
@@ -447,7 +447,7 @@ namespace NorbeRia.dbSAC
                 }
                 // This repeats the Close done in the found branch. It only has an effect when the
                 // series was not found.
-                TmpDataTable1.Close();
+                reader.Close();
             }
             catch (Exception e)
             {
@@ -468,90 +468,90 @@ namespace NorbeRia.dbSAC
 
                 string Ruta = System.Configuration.ConfigurationManager.AppSettings["DirectorioDefault"];
                 R = Ruta + R;
-                SqlDataReader TmpDataTable1 = null;
-                SqlCommand Tmp1 = new SqlCommand("Select * From SACOficinaSerie " +
+                SqlDataReader reader = null;
+                SqlCommand command = new SqlCommand("Select * From SACOficinaSerie " +
                        " Where Oficina = @Oficina " +
                        "  And SerieNCredito = @SerieNCredito", Coneccion);
-                Tmp1.Parameters.AddWithValue("@Oficina", Oficina ?? "");
-                Tmp1.Parameters.AddWithValue("@SerieNCredito", SerieNCredito ?? "");
-                TmpDataTable1 = Tmp1.ExecuteReader();
+                command.Parameters.AddWithValue("@Oficina", Oficina ?? "");
+                command.Parameters.AddWithValue("@SerieNCredito", SerieNCredito ?? "");
+                reader = command.ExecuteReader();
 
-                if (TmpDataTable1.HasRows)
+                if (reader.HasRows)
                 {
-                    TmpDataTable1.Read();
-                    RFC = eb.qeb(TmpDataTable1["RFC"].ToString());
+                    reader.Read();
+                    RFC = eb.qeb(reader["RFC"].ToString());
                     RFC = RFC.Replace("-", "");
                     RFC = RFC.Replace(" ", "");
-                    Emisor = eb.qeb(TmpDataTable1["Emisor"].ToString());
-                    Calle = eb.qeb(TmpDataTable1["Calle"].ToString());
-                    NumExterior = eb.qeb(TmpDataTable1["NumExterior"].ToString());
-                    NumInterior = eb.qeb(TmpDataTable1["NumInterior"].ToString());
-                    Colonia = eb.qeb(TmpDataTable1["Colonia"].ToString());
-                    Municipio = eb.qeb(TmpDataTable1["Municipio"].ToString());
-                    Ciudad = eb.qeb(TmpDataTable1["Ciudad"].ToString());
-                    Estado = eb.qeb(TmpDataTable1["Estado"].ToString());
-                    Pais = eb.qeb(TmpDataTable1["Pais"].ToString());
-                    CP = eb.qeb(TmpDataTable1["CP"].ToString());
-                    Telefono = eb.qeb(TmpDataTable1["Telefono"].ToString());
-                    Email = eb.qeb(TmpDataTable1["Email"].ToString());
-                    Web = eb.qeb(TmpDataTable1["PaginaWeb"].ToString());
-                    Calle1 = eb.qeb(TmpDataTable1["Calle1"].ToString());
-                    NumExterior1 = eb.qeb(TmpDataTable1["NumExterior1"].ToString());
-                    NumInterior1 = eb.qeb(TmpDataTable1["NumInterior1"].ToString());
-                    Colonia1 = eb.qeb(TmpDataTable1["Colonia1"].ToString());
-                    Municipio1 = eb.qeb(TmpDataTable1["Municipio1"].ToString());
-                    Ciudad1 = eb.qeb(TmpDataTable1["Ciudad1"].ToString());
-                    Estado1 = eb.qeb(TmpDataTable1["Estado1"].ToString());
-                    Pais1 = eb.qeb(TmpDataTable1["Pais1"].ToString());
-                    CP1 = eb.qeb(TmpDataTable1["CP1"].ToString());
-                    Telefono1 = eb.qeb(TmpDataTable1["Telefono1"].ToString());
-                    Email1 = eb.qeb(TmpDataTable1["Email1"].ToString());
-                    Web1 = eb.qeb(TmpDataTable1["PaginaWeb1"].ToString());
-                    LugarExpedicion = eb.qeb(TmpDataTable1["CP1"].ToString());
-                    RegimenFiscal_L = TmpDataTable1["RegimenFiscal"].ToString();
-                    RegimenFiscal = TmpDataTable1["RegimenFiscalClave"].ToString();
-                    CFDDirectorio = eb.qeb(TmpDataTable1["CFDDirectorio"].ToString());
-                    CFDFolderSalida = eb.qeb(TmpDataTable1["CFDPathDirFormatosSalida"].ToString());
-                    CFDCertificado = eb.qeb(TmpDataTable1["CFDCertificado"].ToString());
-                    CFDLlavePrivada = eb.qeb(TmpDataTable1["CFDLlavePrivada"].ToString());
-                    CFDCertificadoPass = eb.qeb(TmpDataTable1["CFDLlavePrivadaPass"].ToString());
-                    UbicacionXSL = CFDDirectorio + TmpDataTable1["CFDxsl"].ToString();
+                    Emisor = eb.qeb(reader["Emisor"].ToString());
+                    Calle = eb.qeb(reader["Calle"].ToString());
+                    NumExterior = eb.qeb(reader["NumExterior"].ToString());
+                    NumInterior = eb.qeb(reader["NumInterior"].ToString());
+                    Colonia = eb.qeb(reader["Colonia"].ToString());
+                    Municipio = eb.qeb(reader["Municipio"].ToString());
+                    Ciudad = eb.qeb(reader["Ciudad"].ToString());
+                    Estado = eb.qeb(reader["Estado"].ToString());
+                    Pais = eb.qeb(reader["Pais"].ToString());
+                    CP = eb.qeb(reader["CP"].ToString());
+                    Telefono = eb.qeb(reader["Telefono"].ToString());
+                    Email = eb.qeb(reader["Email"].ToString());
+                    Web = eb.qeb(reader["PaginaWeb"].ToString());
+                    Calle1 = eb.qeb(reader["Calle1"].ToString());
+                    NumExterior1 = eb.qeb(reader["NumExterior1"].ToString());
+                    NumInterior1 = eb.qeb(reader["NumInterior1"].ToString());
+                    Colonia1 = eb.qeb(reader["Colonia1"].ToString());
+                    Municipio1 = eb.qeb(reader["Municipio1"].ToString());
+                    Ciudad1 = eb.qeb(reader["Ciudad1"].ToString());
+                    Estado1 = eb.qeb(reader["Estado1"].ToString());
+                    Pais1 = eb.qeb(reader["Pais1"].ToString());
+                    CP1 = eb.qeb(reader["CP1"].ToString());
+                    Telefono1 = eb.qeb(reader["Telefono1"].ToString());
+                    Email1 = eb.qeb(reader["Email1"].ToString());
+                    Web1 = eb.qeb(reader["PaginaWeb1"].ToString());
+                    LugarExpedicion = eb.qeb(reader["CP1"].ToString());
+                    RegimenFiscal_L = reader["RegimenFiscal"].ToString();
+                    RegimenFiscal = reader["RegimenFiscalClave"].ToString();
+                    CFDDirectorio = eb.qeb(reader["CFDDirectorio"].ToString());
+                    CFDFolderSalida = eb.qeb(reader["CFDPathDirFormatosSalida"].ToString());
+                    CFDCertificado = eb.qeb(reader["CFDCertificado"].ToString());
+                    CFDLlavePrivada = eb.qeb(reader["CFDLlavePrivada"].ToString());
+                    CFDCertificadoPass = eb.qeb(reader["CFDLlavePrivadaPass"].ToString());
+                    UbicacionXSL = CFDDirectorio + reader["CFDxsl"].ToString();
                     // NombreXsl comes from CFDxslNT, but UbicacionXSL is still built from CFDxsl.
-                    NombreXsl = TmpDataTable1["CFDxslNT"].ToString();
+                    NombreXsl = reader["CFDxslNT"].ToString();
 
-                    PACUsuario = TmpDataTable1["UsernamePac"].ToString();
-                    PACContraseña = TmpDataTable1["PasswordPac"].ToString();
-                    ModoPrueba = (bool)TmpDataTable1["ModoPrueba"];
-                    DiferenciaHoras = (int)TmpDataTable1["DiferenciaHoras"];
+                    PACUsuario = reader["UsernamePac"].ToString();
+                    PACContraseña = reader["PasswordPac"].ToString();
+                    ModoPrueba = (bool)reader["ModoPrueba"];
+                    DiferenciaHoras = (int)reader["DiferenciaHoras"];
 
-                    TmpDataTable1.Close();
+                    reader.Close();
                     Sql = "Select * From SACOficinaSerieF " +
                          " Where Oficina = @Oficina" +
                          "   And SerieCFD = @SerieNCredito" +
                          "   And FolioInicial <= " + NCredito.ToString() +
                          "   And FolioFinal >= " + NCredito.ToString();
 
-                    SqlDataReader TmpDataTable2 = null;
-                    SqlCommand Tmp2 = new SqlCommand(Sql, Coneccion);
-                    Tmp2.Parameters.AddWithValue("@Oficina", Oficina ?? "");
-                    Tmp2.Parameters.AddWithValue("@SerieNCredito", SerieNCredito ?? "");
-                    TmpDataTable2 = Tmp2.ExecuteReader();
+                    SqlDataReader readerFolio = null;
+                    SqlCommand commandFolio = new SqlCommand(Sql, Coneccion);
+                    commandFolio.Parameters.AddWithValue("@Oficina", Oficina ?? "");
+                    commandFolio.Parameters.AddWithValue("@SerieNCredito", SerieNCredito ?? "");
+                    readerFolio = commandFolio.ExecuteReader();
 
-                    if (TmpDataTable2.HasRows)
+                    if (readerFolio.HasRows)
                     {
-                        TmpDataTable2.Read();
-                        FolioInicial = (int)TmpDataTable2["FolioInicial"];
-                        FolioFinal = (int)TmpDataTable2["FolioFinal"];
-                        CFDLicencia = TmpDataTable2["Llave"].ToString();
+                        readerFolio.Read();
+                        FolioInicial = (int)readerFolio["FolioInicial"];
+                        FolioFinal = (int)readerFolio["FolioFinal"];
+                        CFDLicencia = readerFolio["Llave"].ToString();
                         Aviso = "";
                     }
-                    TmpDataTable2.Close();
+                    readerFolio.Close();
                 }
                 else
                 {
                     Error = "Error.Serie no encontrada.";
                 }
-                TmpDataTable1.Close();
+                reader.Close();
             }
             catch (Exception e)
             {
@@ -567,12 +567,12 @@ namespace NorbeRia.dbSAC
             try
             {
                 Error = "";
-                SqlCommand Tmp1 = new SqlCommand("Update SACOficinaSerie Set FacturaCFD = FacturaCFD + 1 " +
+                SqlCommand command = new SqlCommand("Update SACOficinaSerie Set FacturaCFD = FacturaCFD + 1 " +
                 " Where Oficina = @Oficina " +
                   "  And Serie = @Serie", Coneccion);
-                Tmp1.Parameters.AddWithValue("@Oficina", Oficina ?? "");
-                Tmp1.Parameters.AddWithValue("@Serie", Serie ?? "");
-                Tmp1.ExecuteNonQuery();
+                command.Parameters.AddWithValue("@Oficina", Oficina ?? "");
+                command.Parameters.AddWithValue("@Serie", Serie ?? "");
+                command.ExecuteNonQuery();
             }
             catch (Exception e)
             {
@@ -592,21 +592,21 @@ namespace NorbeRia.dbSAC
                 Sql = "Select * From SACOficinaSerie " +
                      " Where RFC = @RFC " +
                       " And Emisor is not Null";
-                SqlDataReader TmpDataTable1 = null;
-                SqlCommand Tmp1 = new SqlCommand(Sql, Coneccion);
-                Tmp1.Parameters.AddWithValue("@RFC", RFC ?? "");
-                TmpDataTable1 = Tmp1.ExecuteReader();
-                if (TmpDataTable1.HasRows)
+                SqlDataReader reader = null;
+                SqlCommand command = new SqlCommand(Sql, Coneccion);
+                command.Parameters.AddWithValue("@RFC", RFC ?? "");
+                reader = command.ExecuteReader();
+                if (reader.HasRows)
                 {
-                    TmpDataTable1.Read();
-                    Emisor = TmpDataTable1["Emisor"].ToString();
-                    CFDDirectorio = TmpDataTable1["CFDDirectorio"].ToString();
+                    reader.Read();
+                    Emisor = reader["Emisor"].ToString();
+                    CFDDirectorio = reader["CFDDirectorio"].ToString();
                 }
                 else
                 {
                     Error = "Error.Serie no encontrada.";
                 }
-                TmpDataTable1.Close();
+                reader.Close();
             }
             catch (Exception e)
             {
@@ -624,17 +624,17 @@ namespace NorbeRia.dbSAC
             {
                 Error = "";
                 Sql = "Update SACOficinaSerie Set CFDCertificado = @Certificado, CFDLlavePrivada = @LlavePrivada, CFDLlavePrivadaPass = @Contrasena, CapturoCambio = @CapturoCambio, UltimoCambio = CONVERT(date, getdate()),UltimoCambioHora = CONVERT(char(5), GetDate(), 108), CFDCertificadoVigenteDesde = @VigenteDesde, CFDCertificadoVigenteHasta = @VigenteHasta Where RFC = @RFC ";
-                SqlCommand Tmp1 = new SqlCommand(Sql, Coneccion);
+                SqlCommand command = new SqlCommand(Sql, Coneccion);
                 // A null RFC gives ".cer" and ".key" here, while the WHERE clause compares against
                 // an empty string.
-                Tmp1.Parameters.AddWithValue("@Certificado", RFC + ".cer");
-                Tmp1.Parameters.AddWithValue("@LlavePrivada", RFC + ".key");
-                Tmp1.Parameters.AddWithValue("@Contrasena", Contraseña ?? "");
-                Tmp1.Parameters.AddWithValue("@CapturoCambio", CapturoCambio ?? "");
-                Tmp1.Parameters.AddWithValue("@VigenteDesde", CFDCertificadoVigenteDesde ?? "");
-                Tmp1.Parameters.AddWithValue("@VigenteHasta", CFDCertificadoVigenteHasta ?? "");
-                Tmp1.Parameters.AddWithValue("@RFC", RFC ?? "");
-                Tmp1.ExecuteNonQuery();
+                command.Parameters.AddWithValue("@Certificado", RFC + ".cer");
+                command.Parameters.AddWithValue("@LlavePrivada", RFC + ".key");
+                command.Parameters.AddWithValue("@Contrasena", Contraseña ?? "");
+                command.Parameters.AddWithValue("@CapturoCambio", CapturoCambio ?? "");
+                command.Parameters.AddWithValue("@VigenteDesde", CFDCertificadoVigenteDesde ?? "");
+                command.Parameters.AddWithValue("@VigenteHasta", CFDCertificadoVigenteHasta ?? "");
+                command.Parameters.AddWithValue("@RFC", RFC ?? "");
+                command.ExecuteNonQuery();
             }
             catch (Exception e)
             {
@@ -654,26 +654,26 @@ namespace NorbeRia.dbSAC
                 Sql = "Select * From SACOficinaSerie " +
                      " Where Oficina = @Oficina " +
                       "  And Serie = @Serie";
-                SqlDataReader TmpDataTable1 = null;
-                SqlCommand Tmp1 = new SqlCommand(Sql, Coneccion);
-                Tmp1.Parameters.AddWithValue("@Oficina", Oficina ?? "");
-                Tmp1.Parameters.AddWithValue("@Serie", Serie ?? "");
-                TmpDataTable1 = Tmp1.ExecuteReader();
+                SqlDataReader reader = null;
+                SqlCommand command = new SqlCommand(Sql, Coneccion);
+                command.Parameters.AddWithValue("@Oficina", Oficina ?? "");
+                command.Parameters.AddWithValue("@Serie", Serie ?? "");
+                reader = command.ExecuteReader();
 
-                if (TmpDataTable1.HasRows)
+                if (reader.HasRows)
                 {
-                    TmpDataTable1.Read();
-                    RFCEmisor = TmpDataTable1["RFC"].ToString();
-                    SerieValida = TmpDataTable1["SerieValida"].ToString();
-                    FolioIniValida = (int)TmpDataTable1["FolioIniValida"];
-                    FolioFinValida = (int)TmpDataTable1["FolioFinValida"];
-                    LlaveValida = TmpDataTable1["LlaveValida"].ToString();
+                    reader.Read();
+                    RFCEmisor = reader["RFC"].ToString();
+                    SerieValida = reader["SerieValida"].ToString();
+                    FolioIniValida = (int)reader["FolioIniValida"];
+                    FolioFinValida = (int)reader["FolioFinValida"];
+                    LlaveValida = reader["LlaveValida"].ToString();
                 }
                 else
                 {
                     Error = "Error.Serie para validar no encontrada.";
                 }
-                TmpDataTable1.Close();
+                reader.Close();
             }
             catch (Exception e)
             {

@@ -22,32 +22,32 @@ namespace NorbeRia.dbSAC
         /// </summary>
         public void LeeFolios(string Oficina, string Serie, string FolioFacturaC, SqlConnection Coneccion)
         {
-            SqlDataReader TmpDataTable1 = null;
-            SqlCommand Tmp1 = new SqlCommand("Select * From SACOficinaSerieF " +
+            SqlDataReader reader = null;
+            SqlCommand command = new SqlCommand("Select * From SACOficinaSerieF " +
                     " Where Oficina = @Oficina " +
                       "  And Serie = @Serie " +
                       "  And FolioInicial <= @Folio" +
                       "  And FolioFinal >= @Folio", Coneccion);
-            Tmp1.Parameters.AddWithValue("@Oficina", Oficina ?? "");
-            Tmp1.Parameters.AddWithValue("@Serie", Serie ?? "");
-            Tmp1.Parameters.AddWithValue("@Folio", FolioFacturaC ?? "");
-            TmpDataTable1 = Tmp1.ExecuteReader();
+            command.Parameters.AddWithValue("@Oficina", Oficina ?? "");
+            command.Parameters.AddWithValue("@Serie", Serie ?? "");
+            command.Parameters.AddWithValue("@Folio", FolioFacturaC ?? "");
+            reader = command.ExecuteReader();
             // Read is called before HasRows. When there are no rows, HasRows is still false and
             // the else branch sets Error.
-            TmpDataTable1.Read();
-            if (TmpDataTable1.HasRows)
+            reader.Read();
+            if (reader.HasRows)
             {
-                FolioInicial = (int)TmpDataTable1["FolioInicial"];
-                FolioFinal = (int)TmpDataTable1["FolioFinal"];
-                AprobacionNumero = (int)TmpDataTable1["AprobacionNumero"];
-                AprobacionAge = (int)TmpDataTable1["AprobacionAge"];
-                Llave = TmpDataTable1["Llave"].ToString();
+                FolioInicial = (int)reader["FolioInicial"];
+                FolioFinal = (int)reader["FolioFinal"];
+                AprobacionNumero = (int)reader["AprobacionNumero"];
+                AprobacionAge = (int)reader["AprobacionAge"];
+                Llave = reader["Llave"].ToString();
             }
             else
             {
                 Error = "Folios no encontrados. Verificar ...";
             }
-            TmpDataTable1.Close();
+            reader.Close();
         }
 
     }

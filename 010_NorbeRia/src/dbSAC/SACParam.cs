@@ -21,25 +21,25 @@ namespace NorbeRia.dbSAC
         {
             try
             {
-                SqlDataReader TmpDataTable1 = null;
-                SqlCommand Tmp1 = new SqlCommand("Select * From SACParam ", Coneccion);
-                TmpDataTable1 = Tmp1.ExecuteReader();
+                SqlDataReader reader = null;
+                SqlCommand command = new SqlCommand("Select * From SACParam ", Coneccion);
+                reader = command.ExecuteReader();
                 // With an empty table, the column access that follows throws and the method ends
                 // with Error set.
-                TmpDataTable1.Read();
+                reader.Read();
 
-                RutaArchivos = TmpDataTable1["DirectorioFactElectronica"].ToString();
-                DirectorioFacElectronicaAgeMes = (bool)TmpDataTable1["DirectorioFacElectronicaAgeMes"];
-                MailServer = TmpDataTable1["MailServer"].ToString();
+                RutaArchivos = reader["DirectorioFactElectronica"].ToString();
+                DirectorioFacElectronicaAgeMes = (bool)reader["DirectorioFacElectronicaAgeMes"];
+                MailServer = reader["MailServer"].ToString();
                 // A NULL port reads as empty text and keeps the previous value, 0 by default. Any
                 // other non-int value throws.
-                if (TmpDataTable1["MailServerPort"].ToString() != "")
+                if (reader["MailServerPort"].ToString() != "")
                 {
-                    MailServerPort = (int)TmpDataTable1["MailServerPort"];
+                    MailServerPort = (int)reader["MailServerPort"];
                 }
-                ParamTicket = (bool)TmpDataTable1["ParamTicket"];
-                LlaveMaestra = (bool)TmpDataTable1["LlaveMaestra"];
-                TmpDataTable1.Close();
+                ParamTicket = (bool)reader["ParamTicket"];
+                LlaveMaestra = (bool)reader["LlaveMaestra"];
+                reader.Close();
             }
             catch (Exception e)
             {

@@ -21,23 +21,23 @@ namespace NorbeRia.dbSAC
         {
             try
             {
-                SqlDataReader TmpDataTable1 = null;
-                SqlCommand Tmp1 = new SqlCommand("Select Count(*) As NumRows From SACSesion Where SesionId = @SesionId", Coneccion);
-                Tmp1.Parameters.AddWithValue("@SesionId", SId ?? "");
-                TmpDataTable1 = Tmp1.ExecuteReader();
-                if (TmpDataTable1.HasRows)
+                SqlDataReader reader = null;
+                SqlCommand command = new SqlCommand("Select Count(*) As NumRows From SACSesion Where SesionId = @SesionId", Coneccion);
+                command.Parameters.AddWithValue("@SesionId", SId ?? "");
+                reader = command.ExecuteReader();
+                if (reader.HasRows)
                 {
-                    TmpDataTable1.Read();
-                    i = (int)TmpDataTable1["NumRows"];
+                    reader.Read();
+                    i = (int)reader["NumRows"];
                     B = i > 0;
-                    TmpDataTable1.Close();
+                    reader.Close();
                     if (B)
                     {
                         return true;
                     }
                     return false;
                 }
-                TmpDataTable1.Close();
+                reader.Close();
                 return false;
             }
             catch (Exception e)
@@ -55,20 +55,20 @@ namespace NorbeRia.dbSAC
              Error = "";
             try
             {
-                SqlDataReader TmpDataTable1 = null;
-                SqlCommand Tmp1 = new SqlCommand("Select Usuario From SACSesion Where SesionId = @SesionId ", Coneccion);
-                Tmp1.Parameters.AddWithValue("@SesionId", SId ?? "");
-                TmpDataTable1 = Tmp1.ExecuteReader();
-                if (TmpDataTable1.HasRows)
+                SqlDataReader reader = null;
+                SqlCommand command = new SqlCommand("Select Usuario From SACSesion Where SesionId = @SesionId ", Coneccion);
+                command.Parameters.AddWithValue("@SesionId", SId ?? "");
+                reader = command.ExecuteReader();
+                if (reader.HasRows)
                 {
-                    TmpDataTable1.Read();
-                    Capturo = TmpDataTable1["Usuario"].ToString();
+                    reader.Read();
+                    Capturo = reader["Usuario"].ToString();
                 }
                 else
                 {
                     Error = "No se a podido Obtener Capturó. Usuario no encontrado";
                 }
-                TmpDataTable1.Close();
+                reader.Close();
             }
             catch (Exception e)
             {

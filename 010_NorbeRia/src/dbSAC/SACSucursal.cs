@@ -36,15 +36,15 @@ namespace NorbeRia.dbSAC
                 Sql = "Select * From SACSucursal " +
                      " Where Oficina = @Oficina " +
                       "  And Sucursal = @Sucursal ";
-                SqlDataReader TmpDataTable1 = null;
-                SqlCommand Tmp1 = new SqlCommand(Sql, Coneccion);
-                Tmp1.Parameters.AddWithValue("@Oficina", Oficina ?? "");
-                Tmp1.Parameters.AddWithValue("@Sucursal", Sucursal ?? "");
-                TmpDataTable1 = Tmp1.ExecuteReader();
-                if (TmpDataTable1.HasRows)
+                SqlDataReader reader = null;
+                SqlCommand command = new SqlCommand(Sql, Coneccion);
+                command.Parameters.AddWithValue("@Oficina", Oficina ?? "");
+                command.Parameters.AddWithValue("@Sucursal", Sucursal ?? "");
+                reader = command.ExecuteReader();
+                if (reader.HasRows)
                 {
-                    TmpDataTable1.Read();
-                    SerieCFD = TmpDataTable1["Serie"].ToString();
+                    reader.Read();
+                    SerieCFD = reader["Serie"].ToString();
                 }
                 else
                {
@@ -52,15 +52,15 @@ namespace NorbeRia.dbSAC
                      " Where Sucursal = @Sucursal ";
                     // The first reader must be closed before the next ExecuteReader on the same
                     // connection, unless multiple active result sets are enabled.
-                    TmpDataTable1.Close();
-                    TmpDataTable1 = null;
+                    reader.Close();
+                    reader = null;
                     SqlCommand Tmp = new SqlCommand(Sql, Coneccion);
                     Tmp.Parameters.AddWithValue("@Sucursal", Sucursal ?? "");
-                    TmpDataTable1 = Tmp.ExecuteReader();
-                    if (TmpDataTable1.HasRows)
+                    reader = Tmp.ExecuteReader();
+                    if (reader.HasRows)
                     {
-                        TmpDataTable1.Read();
-                        SerieCFD = TmpDataTable1["Serie"].ToString();
+                        reader.Read();
+                        SerieCFD = reader["Serie"].ToString();
                     }
                     else
                     {
@@ -73,7 +73,7 @@ namespace NorbeRia.dbSAC
  
 
 
-                TmpDataTable1.Close();
+                reader.Close();
             }
             catch (Exception e)
             {
@@ -92,20 +92,20 @@ namespace NorbeRia.dbSAC
                 Error = "";
                 Sql = "Select * From SACSucursal " +
                      " Where Sucursal = @Sucursal ";
-                SqlDataReader TmpDataTable1 = null;
-                SqlCommand Tmp1 = new SqlCommand(Sql, Coneccion);
-                Tmp1.Parameters.AddWithValue("@Sucursal", Sucursal ?? "");
-                TmpDataTable1 = Tmp1.ExecuteReader();
-                if (TmpDataTable1.HasRows)
+                SqlDataReader reader = null;
+                SqlCommand command = new SqlCommand(Sql, Coneccion);
+                command.Parameters.AddWithValue("@Sucursal", Sucursal ?? "");
+                reader = command.ExecuteReader();
+                if (reader.HasRows)
                 {
-                    TmpDataTable1.Read();
-                    Oficina = TmpDataTable1["Oficina"].ToString();
+                    reader.Read();
+                    Oficina = reader["Oficina"].ToString();
                 }
                 else
                 {
                      Error = "Error.Sucursal no encontrada.Sql:" + Sql;
                 }
-                TmpDataTable1.Close();
+                reader.Close();
             }
             catch (Exception e)
             {
@@ -123,20 +123,20 @@ namespace NorbeRia.dbSAC
                 Error = "";
                 Sql = "Select * From SACSucursal " +
                      " Where Oficina = @Oficina ";
-                SqlDataReader TmpDataTable1 = null;
-                SqlCommand Tmp1 = new SqlCommand(Sql, Coneccion);
-                Tmp1.Parameters.AddWithValue("@Oficina", Oficina ?? "");
-                TmpDataTable1 = Tmp1.ExecuteReader();
-                if (TmpDataTable1.HasRows)
+                SqlDataReader reader = null;
+                SqlCommand command = new SqlCommand(Sql, Coneccion);
+                command.Parameters.AddWithValue("@Oficina", Oficina ?? "");
+                reader = command.ExecuteReader();
+                if (reader.HasRows)
                 {
-                    TmpDataTable1.Read();
-                    Sucursal = TmpDataTable1["Sucursal"].ToString();
+                    reader.Read();
+                    Sucursal = reader["Sucursal"].ToString();
                 }
                 else
                 {
                          Error = "Error.Oficina no encontrada. Sql:" + Sql;
                 }
-                TmpDataTable1.Close();
+                reader.Close();
             }
             catch (Exception e)
             {
@@ -157,23 +157,23 @@ namespace NorbeRia.dbSAC
                 string Ruta = System.Configuration.ConfigurationManager.AppSettings["DirectorioDefault"];
                 R = Ruta + R;
 
-                SqlDataReader TmpDataTable1 = null;
-                SqlCommand Tmp1 = new SqlCommand("Select * From SACSucursal " +
+                SqlDataReader reader = null;
+                SqlCommand command = new SqlCommand("Select * From SACSucursal " +
                      " Where Sucursal = @Sucursal " +
                      " And SerieNCredito = @SerieNCredito ", Coneccion);
-                Tmp1.Parameters.AddWithValue("@Sucursal", Sucursal ?? "");
-                Tmp1.Parameters.AddWithValue("@SerieNCredito", SerieNCredito ?? "");
-                TmpDataTable1 = Tmp1.ExecuteReader();
-                if (TmpDataTable1.HasRows)
+                command.Parameters.AddWithValue("@Sucursal", Sucursal ?? "");
+                command.Parameters.AddWithValue("@SerieNCredito", SerieNCredito ?? "");
+                reader = command.ExecuteReader();
+                if (reader.HasRows)
                 {
-                    TmpDataTable1.Read();
-                    Oficina = TmpDataTable1["Oficina"].ToString();
+                    reader.Read();
+                    Oficina = reader["Oficina"].ToString();
                 }
                 else
                 {
                     Error = "Error.Sucursal no encontrada.";
                 }
-                TmpDataTable1.Close();
+                reader.Close();
             }
             catch (Exception e)
             {
