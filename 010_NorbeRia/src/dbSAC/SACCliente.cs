@@ -36,72 +36,72 @@ namespace NorbeRia.dbSAC
         {
             try
             {
-                SqlDataReader MyReader2 = null;
-                SqlCommand CommandM2 = new SqlCommand("Select * From SACCliente " +
+                SqlDataReader reader = null;
+                SqlCommand command = new SqlCommand("Select * From SACCliente " +
                     " Where Clave = @Cliente " +
                     "   And RFC = @RFC", Coneccion);
-                CommandM2.Parameters.Add("@Cliente", System.Data.SqlDbType.VarChar).Value = Cliente;
-                CommandM2.Parameters.Add("@RFC", System.Data.SqlDbType.VarChar).Value = RFC;
-                MyReader2 = CommandM2.ExecuteReader();
+                command.Parameters.Add("@Cliente", System.Data.SqlDbType.VarChar).Value = Cliente;
+                command.Parameters.Add("@RFC", System.Data.SqlDbType.VarChar).Value = RFC;
+                reader = command.ExecuteReader();
                 // Only the first matching row is read; duplicates are ignored.
-                if (MyReader2.HasRows)
+                if (reader.HasRows)
                 {
-                    MyReader2.Read();
-                    Oficina = MyReader2["Oficina"].ToString();
-                    Nombre = MyReader2["Empresa"].ToString();
-                    Calle = MyReader2["Direccion"].ToString();
-                    NumExterior = MyReader2["NumExterior"].ToString();
-                    NumInterior = MyReader2["NumInterior"].ToString();
-                    Colonia = MyReader2["Colonia"].ToString();
-                    Ciudad = MyReader2["Ciudad"].ToString();
-                    Estado = MyReader2["Estado"].ToString();
-                    Pais = MyReader2["Pais"].ToString();
-                    CP = MyReader2["CP"].ToString();
-                    Delegacion = MyReader2["Delegacion"].ToString();
-                    Telefono = MyReader2["Telefono"].ToString();
-                    Celular = MyReader2["Celular"].ToString();
-                    Email = MyReader2["Email"].ToString();
-                    UsoCFDI = MyReader2["UsoCFDI"].ToString();
-                    RegimenFiscal = MyReader2["RegimenFiscalClave"].ToString();
+                    reader.Read();
+                    Oficina = reader["Oficina"].ToString();
+                    Nombre = reader["Empresa"].ToString();
+                    Calle = reader["Direccion"].ToString();
+                    NumExterior = reader["NumExterior"].ToString();
+                    NumInterior = reader["NumInterior"].ToString();
+                    Colonia = reader["Colonia"].ToString();
+                    Ciudad = reader["Ciudad"].ToString();
+                    Estado = reader["Estado"].ToString();
+                    Pais = reader["Pais"].ToString();
+                    CP = reader["CP"].ToString();
+                    Delegacion = reader["Delegacion"].ToString();
+                    Telefono = reader["Telefono"].ToString();
+                    Celular = reader["Celular"].ToString();
+                    Email = reader["Email"].ToString();
+                    UsoCFDI = reader["UsoCFDI"].ToString();
+                    RegimenFiscal = reader["RegimenFiscalClave"].ToString();
                 }
                 else
                 {
                     // The first reader must be closed before the second command runs, because the
                     // connection allows only one open reader at a time.
-                    MyReader2.Close();
-                    CommandM2 = new SqlCommand("Select * From SACClienteRFC " +
+                    reader.Close();
+                    command = new SqlCommand("Select * From SACClienteRFC " +
                     " Where Clave = @Cliente " +
                     "   And RFC = @RFC", Coneccion);
-                    CommandM2.Parameters.Add("@Cliente", System.Data.SqlDbType.VarChar).Value = Cliente;
-                    CommandM2.Parameters.Add("@RFC", System.Data.SqlDbType.VarChar).Value = RFC;
-                    MyReader2 = CommandM2.ExecuteReader();
-                    if (MyReader2.HasRows)
+                    command.Parameters.Add("@Cliente", System.Data.SqlDbType.VarChar).Value = Cliente;
+                    command.Parameters.Add("@RFC", System.Data.SqlDbType.VarChar).Value = RFC;
+                    reader = command.ExecuteReader();
+                    if (reader.HasRows)
                     {
-                        MyReader2.Read();
-                        Nombre = MyReader2["Empresa"].ToString();
-                        Calle = MyReader2["Direccion"].ToString();
-                        NumExterior = MyReader2["NumExterior"].ToString();
-                        NumInterior = MyReader2["NumInterior"].ToString();
-                        Colonia = MyReader2["Colonia"].ToString();
-                        Ciudad = MyReader2["Ciudad"].ToString();
-                        Estado = MyReader2["Estado"].ToString();
-                        Pais = MyReader2["Pais"].ToString();
-                        CP = MyReader2["CP"].ToString();
-                        Delegacion = MyReader2["Delegacion"].ToString();
-                        Telefono = MyReader2["Telefono"].ToString();
-                        Celular = MyReader2["Celular"].ToString();
-                        Email = MyReader2["Email"].ToString();
-                        UsoCFDI = MyReader2["UsoCFDI"].ToString();
-                        RegimenFiscal = MyReader2["RegimenFiscalClave"].ToString();
+                        reader.Read();
+                        Nombre = reader["Empresa"].ToString();
+                        Calle = reader["Direccion"].ToString();
+                        NumExterior = reader["NumExterior"].ToString();
+                        NumInterior = reader["NumInterior"].ToString();
+                        Colonia = reader["Colonia"].ToString();
+                        Ciudad = reader["Ciudad"].ToString();
+                        Estado = reader["Estado"].ToString();
+                        Pais = reader["Pais"].ToString();
+                        CP = reader["CP"].ToString();
+                        Delegacion = reader["Delegacion"].ToString();
+                        Telefono = reader["Telefono"].ToString();
+                        Celular = reader["Celular"].ToString();
+                        Email = reader["Email"].ToString();
+                        UsoCFDI = reader["UsoCFDI"].ToString();
+                        RegimenFiscal = reader["RegimenFiscalClave"].ToString();
                     }
                     else
                     {
                         // Error is never cleared on entry, so an earlier message stays visible
                         // after a later successful read.
-                        Error = "Error. Cliente no encontrado." + CommandM2.CommandText;
+                        Error = "Error. Cliente no encontrado." + command.CommandText;
                     }
                 }
-                MyReader2.Close();
+                reader.Close();
 
             }
             catch (Exception Ex)
@@ -118,19 +118,19 @@ namespace NorbeRia.dbSAC
         {
             try
             {
-                SqlDataReader MyReader2 = null;
-                SqlCommand CommandM2 = new SqlCommand("Select * From SACCliente " +
+                SqlDataReader reader = null;
+                SqlCommand command = new SqlCommand("Select * From SACCliente " +
                     " Where Clave = @Cliente ", Coneccion);
-                CommandM2.Parameters.Add("@Cliente", System.Data.SqlDbType.VarChar).Value = Cliente;
-                MyReader2 = CommandM2.ExecuteReader();
-                if (MyReader2.HasRows)
+                command.Parameters.Add("@Cliente", System.Data.SqlDbType.VarChar).Value = Cliente;
+                reader = command.ExecuteReader();
+                if (reader.HasRows)
                 {
-                    MyReader2.Read();
-                    Nombre = MyReader2["Empresa"].ToString();
-                    Oficina = MyReader2["Oficina"].ToString();
-                    Email = MyReader2["Email"].ToString();
+                    reader.Read();
+                    Nombre = reader["Empresa"].ToString();
+                    Oficina = reader["Oficina"].ToString();
+                    Email = reader["Email"].ToString();
                 }
-                MyReader2.Close();
+                reader.Close();
             }
             catch (Exception Ex)
             {
@@ -147,19 +147,19 @@ namespace NorbeRia.dbSAC
             try
             {
                 Error = "";
-                SqlCommand CommandM2 = new SqlCommand("Update SACCliente " +
+                SqlCommand command = new SqlCommand("Update SACCliente " +
                         " SET UltimaFactura = @UltimaFactura, " +
                         " UltimaFacturaFecha = @UltimaFacturaFecha, " +
                         " NombreCFD = @NombreCFD, " +
                         " NumFacturas = (Select Count(*) From SACConsolidaVtaC Where Cliente = @Cliente And Facturado = 1) " +
                         " Where Clave = @Cliente", Coneccion);
-                CommandM2.Parameters.Add("@UltimaFactura", System.Data.SqlDbType.VarChar).Value = UltimaFactura;
-                CommandM2.Parameters.Add("@UltimaFacturaFecha", System.Data.SqlDbType.DateTime).Value = UltimaFacturaFecha;
+                command.Parameters.Add("@UltimaFactura", System.Data.SqlDbType.VarChar).Value = UltimaFactura;
+                command.Parameters.Add("@UltimaFacturaFecha", System.Data.SqlDbType.DateTime).Value = UltimaFacturaFecha;
                 // Only the base name is passed in; for example "F123" is stored as "F123.pdf".
-                CommandM2.Parameters.Add("@NombreCFD", System.Data.SqlDbType.VarChar).Value = NombreCFD + ".pdf";
-                CommandM2.Parameters.Add("@Cliente", System.Data.SqlDbType.VarChar).Value = Cliente;
+                command.Parameters.Add("@NombreCFD", System.Data.SqlDbType.VarChar).Value = NombreCFD + ".pdf";
+                command.Parameters.Add("@Cliente", System.Data.SqlDbType.VarChar).Value = Cliente;
                 // When no customer matches the key, no rows change and no error is reported.
-                CommandM2.ExecuteNonQuery();
+                command.ExecuteNonQuery();
             }
             catch (Exception Ex)
             {

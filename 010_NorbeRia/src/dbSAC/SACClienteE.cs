@@ -19,22 +19,22 @@ namespace NorbeRia.dbSAC
             int SigFol = 0;
             try
             {
-                SqlDataReader MyReader2 = null;
-                SqlCommand CommandM2 = new SqlCommand("Select IsNull(Max(Folio),0) As Folio From SACClienteE " +
+                SqlDataReader reader = null;
+                SqlCommand command = new SqlCommand("Select IsNull(Max(Folio),0) As Folio From SACClienteE " +
                     " Where Cliente = @Cliente", Coneccion);
-                CommandM2.Parameters.Add("@Cliente", System.Data.SqlDbType.VarChar).Value = Cliente;
-                MyReader2 = CommandM2.ExecuteReader();
+                command.Parameters.Add("@Cliente", System.Data.SqlDbType.VarChar).Value = Cliente;
+                reader = command.ExecuteReader();
                 // MAX with IsNull always returns one row, so the else branch is a fallback only.
-                if (MyReader2.HasRows)
+                if (reader.HasRows)
                 {
-                    MyReader2.Read();
-                    SigFol = (int)MyReader2["Folio"] + 1;
-                    MyReader2.Close();
+                    reader.Read();
+                    SigFol = (int)reader["Folio"] + 1;
+                    reader.Close();
                 }
                 else
                 {
                     SigFol = 1;
-                    MyReader2.Close();
+                    reader.Close();
                 }
 
                 return SigFol;
@@ -58,23 +58,23 @@ namespace NorbeRia.dbSAC
 
                 // The date column gets today's date with the time set to midnight, and the time
                 // column gets hh:mm:ss text (style 108).
-                SqlCommand CommandM2 = new SqlCommand("Insert Into SACClienteE " +
+                SqlCommand command = new SqlCommand("Insert Into SACClienteE " +
                     "(Cliente, Folio, Fecha, Hora, Email, EmailCopia, Asunto, Mensaje, Caja, Venta, SerieCFD, FacturaCFD, Sucursal)" +
                     "Select @Cliente, @Folio, DATEADD(dd, 0, DATEDIFF(dd, 0, GetDate())), "+
                     "Convert(varchar(8),GetDate(),108), @Email, @EmailCopia, @Asunto, @Mensaje, @Caja, @Venta, @SerieCFD, @FacturaCFD, @Sucursal ", Coneccion);
 
-                CommandM2.Parameters.Add("@Cliente", System.Data.SqlDbType.VarChar).Value = Cliente;
-                CommandM2.Parameters.Add("@Folio", System.Data.SqlDbType.Int).Value = SigFol;
-                CommandM2.Parameters.Add("@Email", System.Data.SqlDbType.VarChar).Value = Email;
-                CommandM2.Parameters.Add("@EmailCopia", System.Data.SqlDbType.VarChar).Value = EmailCopia;
-                CommandM2.Parameters.Add("@Asunto", System.Data.SqlDbType.VarChar).Value = Asunto;
-                CommandM2.Parameters.Add("@Mensaje", System.Data.SqlDbType.VarChar).Value = Mensaje;
-                CommandM2.Parameters.Add("@Caja", System.Data.SqlDbType.VarChar).Value = Caja;
-                CommandM2.Parameters.Add("@Venta", System.Data.SqlDbType.VarChar).Value = Venta;
-                CommandM2.Parameters.Add("@SerieCFD", System.Data.SqlDbType.VarChar).Value = SerieCFD;
-                CommandM2.Parameters.Add("@FacturaCFD", System.Data.SqlDbType.VarChar).Value = FacturaCFD;
-                CommandM2.Parameters.Add("@Sucursal", System.Data.SqlDbType.VarChar).Value = Sucursal;
-                CommandM2.ExecuteNonQuery();
+                command.Parameters.Add("@Cliente", System.Data.SqlDbType.VarChar).Value = Cliente;
+                command.Parameters.Add("@Folio", System.Data.SqlDbType.Int).Value = SigFol;
+                command.Parameters.Add("@Email", System.Data.SqlDbType.VarChar).Value = Email;
+                command.Parameters.Add("@EmailCopia", System.Data.SqlDbType.VarChar).Value = EmailCopia;
+                command.Parameters.Add("@Asunto", System.Data.SqlDbType.VarChar).Value = Asunto;
+                command.Parameters.Add("@Mensaje", System.Data.SqlDbType.VarChar).Value = Mensaje;
+                command.Parameters.Add("@Caja", System.Data.SqlDbType.VarChar).Value = Caja;
+                command.Parameters.Add("@Venta", System.Data.SqlDbType.VarChar).Value = Venta;
+                command.Parameters.Add("@SerieCFD", System.Data.SqlDbType.VarChar).Value = SerieCFD;
+                command.Parameters.Add("@FacturaCFD", System.Data.SqlDbType.VarChar).Value = FacturaCFD;
+                command.Parameters.Add("@Sucursal", System.Data.SqlDbType.VarChar).Value = Sucursal;
+                command.ExecuteNonQuery();
             }
             catch (Exception Ex)
             {

@@ -14,23 +14,23 @@ namespace NorbeRia.dbSAC
             string MiError = "";
             try
             {
-                SqlDataReader MyReader2 = null;
-                SqlCommand CommandM2 = new SqlCommand("Select * From SACErrorSAT", Coneccion);
-                MyReader2 = CommandM2.ExecuteReader();
-                if (MyReader2.HasRows)
+                SqlDataReader reader = null;
+                SqlCommand command = new SqlCommand("Select * From SACErrorSAT", Coneccion);
+                reader = command.ExecuteReader();
+                if (reader.HasRows)
                 {
-                    while (MyReader2.Read())
+                    while (reader.Read())
                     {
                         // Looks for "Codigo=" followed by the code and a space, so code 30 does
                         // not match inside 301. The first table row that matches wins.
-                        if (Error.Contains("Codigo=" + MyReader2["Codigo"].ToString() + " "))
+                        if (Error.Contains("Codigo=" + reader["Codigo"].ToString() + " "))
                         {
-                            MiError = MyReader2["Codigo"].ToString() + Environment.NewLine + MyReader2["Error"].ToString() + Environment.NewLine + MyReader2["Solucion"].ToString();
+                            MiError = reader["Codigo"].ToString() + Environment.NewLine + reader["Error"].ToString() + Environment.NewLine + reader["Solucion"].ToString();
                             break;
                         }
                     }
                 }
-                MyReader2.Close();
+                reader.Close();
                 return MiError;
             }
             catch (Exception)

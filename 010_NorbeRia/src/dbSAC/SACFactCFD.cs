@@ -22,33 +22,33 @@ namespace NorbeRia.dbSAC
         /// </summary>
         public void LeeFactCFD(string Oficina, string Serie, string Factura, SqlConnection Coneccion)
         {
-            SqlDataReader MyReader2 = null;
+            SqlDataReader reader = null;
             try
             {
                 Error = "";
-                SqlCommand CommandM2 = new SqlCommand("Select * From SACFactCFD " +
+                SqlCommand command = new SqlCommand("Select * From SACFactCFD " +
                     " Where Oficina = @Oficina " +
                     "   And Serie = @Serie " +
                     "   And Factura = @Factura", Coneccion);
-                CommandM2.Parameters.Add("@Oficina", System.Data.SqlDbType.VarChar).Value = Oficina;
-                CommandM2.Parameters.Add("@Serie", System.Data.SqlDbType.VarChar).Value = Serie;
-                CommandM2.Parameters.Add("@Factura", System.Data.SqlDbType.VarChar).Value = Factura;
-                MyReader2 = CommandM2.ExecuteReader();
-                if (MyReader2.HasRows)
+                command.Parameters.Add("@Oficina", System.Data.SqlDbType.VarChar).Value = Oficina;
+                command.Parameters.Add("@Serie", System.Data.SqlDbType.VarChar).Value = Serie;
+                command.Parameters.Add("@Factura", System.Data.SqlDbType.VarChar).Value = Factura;
+                reader = command.ExecuteReader();
+                if (reader.HasRows)
                 {
-                    MyReader2.Read();
+                    reader.Read();
                     ExisteFolio = true;
-                    NombreCFD = MyReader2["NombreCFDI"].ToString();
-                    UUID = MyReader2["UUIDCFDI"].ToString();
+                    NombreCFD = reader["NombreCFDI"].ToString();
+                    UUID = reader["UUIDCFDI"].ToString();
                     // A null FechaTimbrado throws here, so Error is set while ExisteFolio stays
                     // true.
-                    FechaFactura = (DateTime)MyReader2["FechaTimbrado"];
+                    FechaFactura = (DateTime)reader["FechaTimbrado"];
                 }
                 else
                 {
                     ExisteFolio = false;
                 }
-                MyReader2.Close();
+                reader.Close();
             }
             catch (Exception Ex)
             {
@@ -56,8 +56,8 @@ namespace NorbeRia.dbSAC
             }
             finally
             {
-                if (MyReader2 != null && !MyReader2.IsClosed)
-                    MyReader2.Close();
+                if (reader != null && !reader.IsClosed)
+                    reader.Close();
             }
         }
 
@@ -76,7 +76,7 @@ namespace NorbeRia.dbSAC
             Error = "";
             try
             {
-                SqlCommand CommandM2 = new SqlCommand("Insert Into SACFactCFD " +
+                SqlCommand command = new SqlCommand("Insert Into SACFactCFD " +
                     "(Oficina, Serie, Factura, " +
                     " NombreCFDI, CFDISelloDigital,CFDIXML,CFDICadenaOriginal,CFDICertificado, FacturaTotal,Capturo, " +
                     " FechaAlta,FechaAltaHora, " +
@@ -87,27 +87,27 @@ namespace NorbeRia.dbSAC
                     " @FacturaTotal,@Capturo, " +
                     " DATEADD(dd, 0, DATEDIFF(dd, 0, GetDate())), Convert(varchar(8),GetDate(),108), " +
                     " @UUIDCFDI, @FechaTimbrado, @CFDICertificadoSAT, @CFDISelloDigitalSAT, 0)", Coneccion);
-                CommandM2.Parameters.Add("@Oficina", System.Data.SqlDbType.VarChar).Value = Oficina;
-                CommandM2.Parameters.Add("@Serie", System.Data.SqlDbType.VarChar).Value = Serie;
-                CommandM2.Parameters.Add("@Factura", System.Data.SqlDbType.VarChar).Value = Factura;
+                command.Parameters.Add("@Oficina", System.Data.SqlDbType.VarChar).Value = Oficina;
+                command.Parameters.Add("@Serie", System.Data.SqlDbType.VarChar).Value = Serie;
+                command.Parameters.Add("@Factura", System.Data.SqlDbType.VarChar).Value = Factura;
                 // Stores the PDF name with ".pdf" appended, to match what ActualizaCliente stores.
-                CommandM2.Parameters.Add("@NombreCFDI", System.Data.SqlDbType.VarChar).Value = NombreArchivoPdf + ".pdf";
+                command.Parameters.Add("@NombreCFDI", System.Data.SqlDbType.VarChar).Value = NombreArchivoPdf + ".pdf";
 
-                CommandM2.Parameters.Add("@CFDISelloDigital", System.Data.SqlDbType.VarChar).Value = SelloDigital;
-                CommandM2.Parameters.Add("@CFDIXml", System.Data.SqlDbType.VarChar).Value = Xml;
-                CommandM2.Parameters.Add("@CFDICadenaOriginal", System.Data.SqlDbType.VarChar).Value = CadenaOriginal;
-                CommandM2.Parameters.Add("@CFDICertificado", System.Data.SqlDbType.VarChar).Value = Certificado;
+                command.Parameters.Add("@CFDISelloDigital", System.Data.SqlDbType.VarChar).Value = SelloDigital;
+                command.Parameters.Add("@CFDIXml", System.Data.SqlDbType.VarChar).Value = Xml;
+                command.Parameters.Add("@CFDICadenaOriginal", System.Data.SqlDbType.VarChar).Value = CadenaOriginal;
+                command.Parameters.Add("@CFDICertificado", System.Data.SqlDbType.VarChar).Value = Certificado;
 
-                CommandM2.Parameters.Add("@FacturaTotal", System.Data.SqlDbType.Decimal).Value = Total;
-                CommandM2.Parameters.Add("@Capturo", System.Data.SqlDbType.VarChar).Value = Capturo;
+                command.Parameters.Add("@FacturaTotal", System.Data.SqlDbType.Decimal).Value = Total;
+                command.Parameters.Add("@Capturo", System.Data.SqlDbType.VarChar).Value = Capturo;
 
-                CommandM2.Parameters.Add("@UUIDCFDI", System.Data.SqlDbType.VarChar).Value = UUID;
-                CommandM2.Parameters.Add("@FechaTimbrado", System.Data.SqlDbType.VarChar).Value = FechaTimbrado;
-                CommandM2.Parameters.Add("@CFDICertificadoSAT", System.Data.SqlDbType.VarChar).Value = NoCertificadoSAT;
-                CommandM2.Parameters.Add("@CFDISelloDigitalSAT", System.Data.SqlDbType.VarChar).Value = SelloSAT;
+                command.Parameters.Add("@UUIDCFDI", System.Data.SqlDbType.VarChar).Value = UUID;
+                command.Parameters.Add("@FechaTimbrado", System.Data.SqlDbType.VarChar).Value = FechaTimbrado;
+                command.Parameters.Add("@CFDICertificadoSAT", System.Data.SqlDbType.VarChar).Value = NoCertificadoSAT;
+                command.Parameters.Add("@CFDISelloDigitalSAT", System.Data.SqlDbType.VarChar).Value = SelloSAT;
 
                 // A second insert for the same invoice depends on the table's keys to be rejected.
-                CommandM2.ExecuteNonQuery();
+                command.ExecuteNonQuery();
             }
             catch (Exception Ex)
             {
@@ -120,15 +120,15 @@ namespace NorbeRia.dbSAC
             try
             {
                 Error = "";
-                SqlCommand CommandM2 = new SqlCommand("Update SACFactCFD " +
+                SqlCommand command = new SqlCommand("Update SACFactCFD " +
                         "SET  CFDICancelado = 1,  CFDICanceladoFecha = GetDate(), CFDICanceladoHora = GetDate() " +
                         "Where Oficina = @Oficina " +
                         "  And Serie = @Serie " +
                         "  And Factura = @Factura", Coneccion);
-                CommandM2.Parameters.Add("@Oficina", System.Data.SqlDbType.VarChar).Value = Oficina;
-                CommandM2.Parameters.Add("@Serie", System.Data.SqlDbType.VarChar).Value = Serie;
-                CommandM2.Parameters.Add("@Factura", System.Data.SqlDbType.VarChar).Value = Factura;
-                CommandM2.ExecuteNonQuery();
+                command.Parameters.Add("@Oficina", System.Data.SqlDbType.VarChar).Value = Oficina;
+                command.Parameters.Add("@Serie", System.Data.SqlDbType.VarChar).Value = Serie;
+                command.Parameters.Add("@Factura", System.Data.SqlDbType.VarChar).Value = Factura;
+                command.ExecuteNonQuery();
             }
             catch (Exception Ex)
             {
