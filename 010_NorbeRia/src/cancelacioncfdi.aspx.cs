@@ -22,8 +22,8 @@ namespace NorbeRia
         protected void Page_Load(object sender, EventArgs e)
         {
             StrWrite Sw = new StrWrite();
-            Globales G = new Globales();
-            dbSAC.Conexion C = new dbSAC.Conexion();
+            Globales GlobalesObj = new Globales();
+            dbSAC.Conexion ConexionObj = new dbSAC.Conexion();
 
             string SId = Request.QueryString["SId"];
             string Folio = Request.QueryString["Folio"];
@@ -98,11 +98,11 @@ namespace NorbeRia
                 /// Inicializar Objetos
                 /// ***************************************************************************************************************
                 /// Abrir BD
-                C.LeeBaseDeDatos(Globales.MiConeccionS, Globales.BaseDeDatos);
-                SqlConnection MyConnection = new SqlConnection(C.MiConeccionS2);
-                SqlConnection MyConnectionEscritura = new SqlConnection(C.MiConeccionS2);
+                ConexionObj.LeeBaseDeDatos(Globales.MiConeccionS, Globales.BaseDeDatos);
+                SqlConnection MyConnection = new SqlConnection(ConexionObj.MiConeccionS2);
+                SqlConnection MyConnectionEscritura = new SqlConnection(ConexionObj.MiConeccionS2);
 
-                if (C.Error != "")
+                if (ConexionObj.Error != "")
                 {
                     Sw.WriteStr(SId + ".No se ha podido establecer el ODBC de la Base.", rutalog);
                     Response.Write(PatronError.Replace("%Error%", "No se ha podido establecer el ODBC de la Base."));
@@ -110,15 +110,15 @@ namespace NorbeRia
                 }
                 else
                 {
-                    Sw.WriteStr(SId + "." + C.BaseValor + " Base:" + Globales.BaseDeDatos, rutalog);
+                    Sw.WriteStr(SId + "." + ConexionObj.BaseValor + " Base:" + Globales.BaseDeDatos, rutalog);
 
-                    MyConnection = new SqlConnection(C.MiConeccionS2);
-                    MyConnectionEscritura = new SqlConnection(C.MiConeccionS2);
+                    MyConnection = new SqlConnection(ConexionObj.MiConeccionS2);
+                    MyConnectionEscritura = new SqlConnection(ConexionObj.MiConeccionS2);
                     try
                     {
-                        MyConnection.ConnectionString = C.MiConeccionS2;
+                        MyConnection.ConnectionString = ConexionObj.MiConeccionS2;
                         MyConnection.Open();
-                        MyConnectionEscritura.ConnectionString = C.MiConeccionS2;
+                        MyConnectionEscritura.ConnectionString = ConexionObj.MiConeccionS2;
                         MyConnectionEscritura.Open();
                     }
                     catch (Exception Ex)
@@ -176,7 +176,7 @@ namespace NorbeRia
                 // Cargar Version BD
                 try
                 {
-                    G.LeeVersionBD(MyConnection);
+                    GlobalesObj.LeeVersionBD(MyConnection);
                     Sw.WriteStr(SId + ".Version: " + Ver + " DBVersionFecha:" + Globales.VersionBD, rutalog);
                 }
                 catch (Exception Ex)
