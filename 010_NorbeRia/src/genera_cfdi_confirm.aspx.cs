@@ -63,7 +63,7 @@ namespace NorbeRia
                 string MyDia = "";
                 string MyTDocumento = "";
                 string MyTLetra = "";
-                string MyEmisorCODA01 = "";
+                string MyVendedorVenta = "";
                 string MyReferencia = "";
                 string MyComentario = "";
                 string MyReceptor = "";
@@ -151,13 +151,13 @@ namespace NorbeRia
                 {
                     try
                     {
-                        string[] pl = opciones.Split(',');
-                        MyOficina = pl[0];
-                        MySerieInput = pl[1];
-                        Respuesta = Convert.ToInt32(pl[2]);
-                        MyRfcReceptor = pl[3].Replace("_AMP_", "&");
+                        string[] MyParametros = opciones.Split(',');
+                        MyOficina = MyParametros[0];
+                        MySerieInput = MyParametros[1];
+                        Respuesta = Convert.ToInt32(MyParametros[2]);
+                        MyRfcReceptor = MyParametros[3].Replace("_AMP_", "&");
                         MyRfcReceptor = MyRfcReceptor.Replace("_N_", "Ñ");
-                        MyEmisorSerieF = pl[4];
+                        MyEmisorSerieF = MyParametros[4];
 
 
                         string[] MyIdo = MySerieInput.Split('-');
@@ -378,7 +378,7 @@ namespace NorbeRia
 
                             MyTDocumento = "FACTURA";
                             MyTLetra = MySacVtaC.TolandeTro;
-                            MyEmisorCODA01 = MySacVtaC.Vendedor;
+                            MyVendedorVenta = MySacVtaC.Vendedor;
                             MyReferencia = MySacVtaC.Referencia;
                             MyComentario = MySacVtaC.Comentario;
 
@@ -504,7 +504,7 @@ namespace NorbeRia
 
                     MyAddenda[CantExtras] = new ExtraType();
                     MyAddenda[CantExtras].atributo = "Vendedor";
-                    MyAddenda[CantExtras].valor = MyEmisorCODA01;
+                    MyAddenda[CantExtras].valor = MyVendedorVenta;
                     CantExtras++;
 
                     MyAddenda[CantExtras] = new ExtraType();
@@ -994,7 +994,7 @@ namespace NorbeRia
                             MyPDF.ConstruirPdf(MyCFDDirectorio, MyPathLog_Folio, MyNombreArchivoCFD,
                                                   MycfdiCE.Rfc, MycfdiCR.Rfc.Replace("Ñ", "&ntilde;"),
                                                   MycfdiC.Total, MyNombreXsl, MyUUID,
-                                                  MyTDocumento, MyTLetra, MyEmisorCODA01, MyReferencia, MyComentario,
+                                                  MyTDocumento, MyTLetra, MyVendedorVenta, MyReferencia, MyComentario,
                                                   MyEmisorTel, MyEmisorTel1, MyEmisorEmail, MyEmisorEmail1, MyContacto, MyContacto1,
                                                   MyReceptor, MyEmisorSerieF, MySerieInput, MyReceptorTel, MyReceptorEmail, "", "", MySacCliente.Celular,
                                                   MyIdOperacion, MyFecha, MySerieV, MyVendedorV, MyOficinaV,
@@ -1214,7 +1214,7 @@ namespace NorbeRia
                                         MyPDF.ConstruirPdf(MyCFDDirectorio, MyPathLog_Folio, MyNombreArchivoCFD,
                                         MycfdiCE.Rfc, MycfdiCR.Rfc,
                                         MycfdiC.Total, MyNombreXsl, MyUUID,
-                                        MyTDocumento, MyTLetra, MyEmisorCODA01, MyReferencia, MyComentario,
+                                        MyTDocumento, MyTLetra, MyVendedorVenta, MyReferencia, MyComentario,
                                         MyEmisorTel, MyEmisorTel1, MyEmisorEmail, MyEmisorEmail1, MyContacto, MyContacto1,
                                         MyReceptor, MyEmisorSerieF, MySerieInput, MyReceptorTel, MyReceptorEmail, "", "", MySacCliente.Celular,
                                         MyIdOperacion, MyFecha, MySerieV, MyVendedorV, MyOficinaV,
