@@ -18,7 +18,7 @@ namespace NorbeRia
             return Resultado;
         }
 
-        public string qeb(string Val)
+        public string QuitaEspaciosRepetidos(string Val)
         {
             Resultado = Val.Trim();
             Resultado = Resultado.Replace("\r", " ");
