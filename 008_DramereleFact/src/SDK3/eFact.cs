@@ -124,8 +124,7 @@ namespace Dramerel.eFact.SDK3
         /// </summary>
         public static string VersionSDK()
         {
-            var version_SDK = System.Reflection.Assembly.GetExecutingAssembly().GetName().Version.ToString();
-            return version_SDK;
+            return System.Reflection.Assembly.GetExecutingAssembly().GetName().Version.ToString();
         }
 
         /// <summary>
@@ -791,8 +790,7 @@ namespace Dramerel.eFact.SDK3
                 rsaClavePrivada.FromXmlString(strClavePrivadaDecryptada);
                 signFormatter = new RSAPKCS1SignatureFormatter(rsaClavePrivada);
                 signFormatter.SetHashAlgorithm("SHA256");
-                string strSello = System.Convert.ToBase64String(signFormatter.CreateSignature(sha256bytes)).ToString();
-                return strSello;
+                return System.Convert.ToBase64String(signFormatter.CreateSignature(sha256bytes));
             }
             catch
             {

@@ -322,8 +322,7 @@ namespace Dramerel.eFact.SDK4
         /// <returns>Versión actual del SDK</returns>
         public static string VersionSDK()
         {
-            var versionNumber = System.Reflection.Assembly.GetExecutingAssembly().GetName().Version.ToString();
-            return versionNumber;
+            return System.Reflection.Assembly.GetExecutingAssembly().GetName().Version.ToString();
         }
 
         /// <summary>
@@ -1208,7 +1207,7 @@ namespace Dramerel.eFact.SDK4
                 RSASignFormatter = new RSAPKCS1SignatureFormatter(RSACryptoService);
                 RSASignFormatter.SetHashAlgorithm("SHA256");
 
-                return Convert.ToBase64String(RSASignFormatter.CreateSignature(hashedDataBytes)).ToString();
+                return Convert.ToBase64String(RSASignFormatter.CreateSignature(hashedDataBytes));
 
             }
             catch
