@@ -183,7 +183,7 @@ namespace NorbeRia
                             conn.Open();
                             dataConnReader.ConnectionString = miConeccion.MiConeccionS2;
                             dataConnReader.Open();
-                            Unload += (s, a) => { conn.Dispose(); dataConnReader.Dispose(); };
+                            Unload += delegate { conn.Dispose(); dataConnReader.Dispose(); };
                         }
                         catch (Exception ex)
                         {
