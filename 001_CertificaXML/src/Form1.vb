@@ -216,14 +216,15 @@ Public Class Form1
         Next
 
         ' selloCorrecto holds the outcome of the last file processed, or of the file that stopped
-        ' the loop, not of the whole batch.
-        If selloCorrecto Then
+        ' the loop, not of the whole batch. An original string left without its seal means the key
+        ' could not sign it.
+        If (selloCorrecto And cadenaOriginal.Length = 0) Or (cadenaOriginal.Length > 0 And cadenaSellada.Length > 0) Then
             If sellosCreados > 0 Then
                 MessageBox.Show("Se termino de sellar los archivos. Le falta mandarlos al PAC a que los timbre" + Chr(13) + Chr(10) + "ARCHIVOS SELLADOS " + sellosCreados.ToString + Chr(13) + Chr(10) + "ARCHIVOS ERRONEOS " + sellosErroneos.ToString, "Sellar recibos")
             Else
                 MessageBox.Show("Error al sellar los recibos." + Chr(13) + Chr(10) + "ARCHIVOS ERRONEOS " + sellosErroneos.ToString, "Error al sellar los recibos")
             End If
-        ElseIf cadenaSellada.Length = 0 And selloCorrecto Then
+        ElseIf cadenaSellada.Length = 0 And cadenaOriginal.Length > 0 Then
             MessageBox.Show("Error al sellar los recibos. La contraseña de la llave es incorrecta, favor de verificar la configuración.", "Error al sellar los recibos")
         Else
             MessageBox.Show("Error en el certificado seleccionado no corresponde a la empresa.", "Error en el certificado")
