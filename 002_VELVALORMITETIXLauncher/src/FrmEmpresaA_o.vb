@@ -90,7 +90,8 @@ Public Class FrmEmpresaAño
             End If
             oReader.Close()
         Catch ex As Exception
-
+            RadMessageBox.SetThemeName("TelerikMetroBlue")
+            RadMessageBox.Show("Existió un error al cargar la información. " & vbCrLf & ex.Message, " ", MessageBoxButtons.OK, RadMessageIcon.Error)
         Finally
             ' Runs even when a query fails, so the connection is always released.
             cnx.Close()
@@ -103,6 +104,11 @@ Public Class FrmEmpresaAño
 
     Private Sub CheckedListBox2_SelectedIndexChanged(sender As Object, e As System.EventArgs) Handles CheckedListBox2.SelectedIndexChanged
         TotalRegistros()
+    End Sub
+
+    Private Sub CheckedListBox_ItemCheck(sender As Object, e As System.Windows.Forms.ItemCheckEventArgs) Handles CheckedListBox1.ItemCheck, CheckedListBox2.ItemCheck
+        ' ItemCheck fires before the new state is applied, so the total is computed afterwards.
+        Me.BeginInvoke(New System.Windows.Forms.MethodInvoker(AddressOf TotalRegistros))
     End Sub
 
     ''' <summary>
@@ -141,6 +147,7 @@ Public Class FrmEmpresaAño
         _assembly = System.Reflection.Assembly.GetExecutingAssembly()
         Dim reader As New System.IO.StreamReader(_assembly.GetManifestResourceStream("VELVALOR.MITETIX.Launcher.04_Database.Script.v2.0.sql"))
         Dim info As String = reader.ReadToEnd()
+        reader.Close()
 
         ' Passing a String where Split expects Char uses only its first character, so lines split
         ' on carriage return and each later piece keeps its leading line feed; that feed keeps
