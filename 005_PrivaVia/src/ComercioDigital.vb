@@ -47,8 +47,8 @@ Public Class ComercioDigital
         Dim response As Array
 
         ' Success here requires characters 1 to 4 to be "tfd:", so the reply must begin with one
-        ' character before "tfd:". A reply shorter than 10 characters makes Substring throw.
-        If xml_tim.Substring(1, 5) = "Error" Or xml_tim.Substring(5, 5) = "Error" Or xml_tim.Substring(1, 3) = "ERR" Or xml_tim.Substring(1, 4) <> "tfd:" Then
+        ' character before "tfd:". A reply shorter than 10 characters counts as a failure.
+        If xml_tim.Length < 10 OrElse xml_tim.Substring(1, 5) = "Error" OrElse xml_tim.Substring(5, 5) = "Error" OrElse xml_tim.Substring(1, 3) = "ERR" OrElse xml_tim.Substring(1, 4) <> "tfd:" Then
             iRegistrosError = iRegistrosError + 1
             Utilerias.AccesoDisco.GuardarArchivoTexto(pathFile & "\CFDIS\" & _nombreCortoArchivo & ".LOG", xml_tim)
 
@@ -56,7 +56,7 @@ Public Class ComercioDigital
             ' This version's service returns only the TimbreFiscalDigital fragment, so it must be
             ' merged into the original document before saving.
             xmlresp = add_timbre(_xml, xml_tim)
-            If xmlresp.Length <= 0 Or xmlresp.Substring(1, 3) = "@@@" Or xmlresp.Substring(5, 5) = "Error" Then
+            If xmlresp.Length <= 0 OrElse xmlresp.Substring(1, 3) = "@@@" OrElse xmlresp.Substring(5, 5) = "Error" Then
                 iRegistrosError = iRegistrosError + 1
                 Utilerias.AccesoDisco.GuardarArchivoTexto(pathFile & "\CFDIS\" & _nombreCortoArchivo & ".LOG", xmlresp)
             Else
@@ -131,9 +131,9 @@ Public Class ComercioDigital
         Dim response As Array
         xml_tim = xml_tim.Trim
 
-        ' Any reply containing "Error" anywhere, or starting with "ERR" from a transport failure,
-        ' counts as a failure. The Substring tests need at least 10 characters.
-        If InStr(xml_tim, "Error") > 0 Or xml_tim.Substring(1, 5) = "Error" Or xml_tim.Substring(5, 5) = "Error" Or xml_tim.Substring(0, 3) = "ERR" Then
+        ' Any non-XML reply containing "Error", a reply shorter than 10 characters, or one starting
+        ' with "ERR" from a transport failure, counts as a failure.
+        If (InStr(xml_tim, "Error") > 0 AndAlso Not xml_tim.StartsWith("<")) OrElse xml_tim.Length < 10 OrElse xml_tim.Substring(1, 5) = "Error" OrElse xml_tim.Substring(5, 5) = "Error" OrElse xml_tim.Substring(0, 3) = "ERR" Then
             iRegistrosError = iRegistrosError + 1
             ' This log name keeps the extension, so "A1.XML" logs as "A1.XML.LOG". Timbrar looks
             ' for that name when it cleans up.
@@ -148,6 +148,9 @@ Public Class ComercioDigital
 
             If System.IO.File.Exists(pathFile & "\CFDIS\" & _nombreCortoArchivo & ".LOG") Then
                 Kill(pathFile & "\CFDIS\" & _nombreCortoArchivo & ".LOG")
+            End If
+            If System.IO.File.Exists(pathFile & "\CFDIS\" & _nombreArchivo & ".LOG") Then
+                Kill(pathFile & "\CFDIS\" & _nombreArchivo & ".LOG")
             End If
             Kill(_pathArchentrsa & _nombreArchivo)
             iRegistrosCorrectos = iRegistrosCorrectos + 1
@@ -196,7 +199,7 @@ Public Class ComercioDigital
         Dim response As Array
         xml_tim = xml_tim.Trim
 
-        If InStr(xml_tim, "Error") > 0 Or xml_tim.Substring(1, 5) = "Error" Or xml_tim.Substring(5, 5) = "Error" Or xml_tim.Substring(0, 3) = "ERR" Then
+        If (InStr(xml_tim, "Error") > 0 AndAlso Not xml_tim.StartsWith("<")) OrElse xml_tim.Length < 10 OrElse xml_tim.Substring(1, 5) = "Error" OrElse xml_tim.Substring(5, 5) = "Error" OrElse xml_tim.Substring(0, 3) = "ERR" Then
             iRegistrosError = iRegistrosError + 1
             Utilerias.AccesoDisco.GuardarArchivoTexto(pathFile & "\CFDIS\" & _nombreCortoArchivo & ".LOG", xml_tim)
             Kill(_pathArchentrsa & _nombreArchivo)
@@ -316,7 +319,11 @@ Public Class ComercioDigital
             str_error = res.GetResponseHeader("errMsg")
             cadena = res.GetResponseHeader("cadena")
             str_isaldo = res.GetResponseHeader("saldo")
-            saldo = CInt(Convert.ToDouble(str_isaldo))
+            If str_isaldo <> "" Then
+                saldo = CInt(Convert.ToDouble(str_isaldo))
+            Else
+                saldo = 0
+            End If
 
             status = res.StatusCode
             Dim dt_received As New System.IO.StreamReader(res.GetResponseStream)
@@ -357,6 +364,10 @@ Public Class ComercioDigital
             ' The "ERR-TXM" prefix is what the 3.3 and 4.0 callers detect with their index-0 "ERR"
             ' test.
             Return "ERR-TXM  " & strurl & vbLf & ex.ToString
+        Finally
+            If res IsNot Nothing Then
+                res.Close()
+            End If
         End Try
         Return xml_tim
     End Function
@@ -457,6 +468,10 @@ Public Class ComercioDigital
         Catch ex As Exception
             Console.WriteLine("Error CFDI TXM " & strurl & "   err=" & ex.ToString & vbLf & vbLf)
             Return "ERR-TXM  " & strurl & vbLf & ex.ToString
+        Finally
+            If res IsNot Nothing Then
+                res.Close()
+            End If
         End Try
         Return xml_tim
     End Function
@@ -505,7 +520,11 @@ Public Class ComercioDigital
             res = CType(req.GetResponse(), Net.HttpWebResponse)
             cadena = res.GetResponseHeader("cadena")
             str_isaldo = res.GetResponseHeader("saldo")
-            saldo = CInt(Convert.ToDouble(str_isaldo))
+            If str_isaldo <> "" Then
+                saldo = CInt(Convert.ToDouble(str_isaldo))
+            Else
+                saldo = 0
+            End If
             status = res.StatusCode
             Dim dt_received As New System.IO.StreamReader(res.GetResponseStream)
             xml_tim = dt_received.ReadToEnd
@@ -539,6 +558,10 @@ Public Class ComercioDigital
         Catch ex As Exception
             Console.WriteLine("Error CFDI TXM " & strurlLog & "   err=" & ex.ToString & vbLf & vbLf)
             Return "ERR-TXM  " & strurlLog & vbLf & ex.ToString
+        Finally
+            If res IsNot Nothing Then
+                res.Close()
+            End If
         End Try
         Return xml_tim
     End Function

@@ -52,13 +52,14 @@ Public Class OtrosPacTests
         Return String.Join(",", resultado.Cast(Of Integer)())
     End Function
 
-    ' Through the program: two sealed receipts come back stamped with their TFD cadena and QR, an
-    ' unsealed one gets its .LOG with the PAC's refusal, the XML folder is emptied and the marker written.
+    ' Through the program: two sealed receipts, one whose concept reads "Error", come back stamped with
+    ' their TFD cadena and QR, an unsealed one gets its .LOG with the PAC's refusal, the XML folder is
+    ' emptied and the marker written.
     Private Shared Sub TimbraDosYRechazaUno(numero As Integer, pac As String, prueba As String)
         Dim c As String = Carpeta()
         Empresa(numero, pac, prueba, c)
         Recibo(Path.Combine(c, "XML", "R1.XML"), 1)
-        Recibo(Path.Combine(c, "XML", "R2.XML"), 2)
+        Recibo(Path.Combine(c, "XML", "R2.XML"), 2, descripcion:="Pago de nómina, ajuste por Error de cálculo")
         Recibo(Path.Combine(c, "XML", "MAL.XML"), 3, sellar:=False)
 
         Ejecutar(c, numero, "PRUEBAS")

@@ -61,10 +61,10 @@ Friend Module Programa
     End Function
 
     ''' <summary>A CFDI 4.0 payroll receipt sealed with the test CSD (or left with an empty seal).</summary>
-    Friend Sub Recibo(archivo As String, folio As Integer, Optional sellar As Boolean = True)
+    Friend Sub Recibo(archivo As String, folio As Integer, Optional sellar As Boolean = True, Optional descripcion As String = "Pago de nómina")
         Dim cert As New X509Certificate2(Path.Combine(AppContext.BaseDirectory, "csd_prueba.pfx"), "12345678a", X509KeyStorageFlags.Exportable)
         Dim doc As New XmlDocument()
-        doc.LoadXml(String.Format(Plantilla, folio, Convert.ToBase64String(cert.RawData)))
+        doc.LoadXml(String.Format(Plantilla, folio, Convert.ToBase64String(cert.RawData), descripcion))
         If sellar Then
             Dim xslt As New XslCompiledTransform()
             xslt.Load(Path.Combine(Raiz, "008_DramereleFact", "src", "Resources", "cadenaoriginal_4_0.xslt"))
@@ -80,7 +80,7 @@ Friend Module Programa
         "<cfdi:Comprobante xmlns:cfdi=""http://www.sat.gob.mx/cfd/4"" Version=""4.0"" Serie=""N"" Folio=""{0}"" Fecha=""2024-01-15T10:00:00"" Sello="""" NoCertificado=""30001000000500003416"" Certificado=""{1}"" SubTotal=""1000.00"" Moneda=""MXN"" Total=""1000.00"" TipoDeComprobante=""N"" Exportacion=""01"" MetodoPago=""PUE"" LugarExpedicion=""06000"">" &
         "<cfdi:Emisor Rfc=""EKU9003173C9"" Nombre=""EMPRESA DE PRUEBA"" RegimenFiscal=""601""/>" &
         "<cfdi:Receptor Rfc=""XAXX010101000"" Nombre=""TRABAJADOR DE PRUEBA"" DomicilioFiscalReceptor=""06000"" RegimenFiscalReceptor=""605"" UsoCFDI=""CN01""/>" &
-        "<cfdi:Conceptos><cfdi:Concepto ClaveProdServ=""84111505"" Cantidad=""1"" ClaveUnidad=""ACT"" Descripcion=""Pago de nómina"" ValorUnitario=""1000.00"" Importe=""1000.00"" ObjetoImp=""01""/></cfdi:Conceptos>" &
+        "<cfdi:Conceptos><cfdi:Concepto ClaveProdServ=""84111505"" Cantidad=""1"" ClaveUnidad=""ACT"" Descripcion=""{2}"" ValorUnitario=""1000.00"" Importe=""1000.00"" ObjetoImp=""01""/></cfdi:Conceptos>" &
         "</cfdi:Comprobante>"
 
     ''' <summary>Starts PrivaVia.exe "&lt;folder&gt;\|&lt;empresa&gt;|&lt;ambiente&gt;" from its folder and waits for it, closing each dialog it shows.</summary>
