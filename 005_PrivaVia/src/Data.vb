@@ -50,6 +50,10 @@ Public Class Data
                 sbldMensaje.AppendFormat("StackTrace:{0}{1}{0}{0}", vbNewLine, ex.StackTrace)
 
                 Elog.Source = achAppName
+                Try
+                    Elog.WriteEntry(sbldMensaje.ToString(), System.Diagnostics.EventLogEntryType.Error)
+                Catch
+                End Try
 
                 achSQLStatement = Nothing : aht = Nothing
                 ' Throw with no operand rethrows the original exception with its stack trace,
