@@ -43,7 +43,11 @@ Public Class Detecno_PAC
 
                 Dim respuesta As New DetecnoPruebas2025.Xml
 
-                respuesta = ClientWebService.TimbrarCfdi(_usuarioPAC, _contraPAC, strXMLContent, contrato)
+                Try
+                    respuesta = ClientWebService.TimbrarCfdi(_usuarioPAC, _contraPAC, strXMLContent, contrato)
+                Finally
+                    CerrarCliente(ClientWebService)
+                End Try
                 If respuesta.Success = False Then
                     ' VB does not process escape sequences, so "\r\n" is written to the log as
                     ' four literal characters.
@@ -60,7 +64,11 @@ Public Class Detecno_PAC
 
                 Dim respuesta As New Detecno2025.Xml
 
-                respuesta = ClientWebService.TimbrarCfdi(_usuarioPAC, _contraPAC, strXMLContent, contrato)
+                Try
+                    respuesta = ClientWebService.TimbrarCfdi(_usuarioPAC, _contraPAC, strXMLContent, contrato)
+                Finally
+                    CerrarCliente(ClientWebService)
+                End Try
 
                 If respuesta.Success = False Then
                     strMessage = respuesta.Msg + "\r\n" + respuesta.ErrDesc
@@ -134,6 +142,18 @@ Public Class Detecno_PAC
             Return "@@@" & err.ToString()
         End Try
     End Function
+
+    Private Shared Sub CerrarCliente(ByVal cliente As System.ServiceModel.ICommunicationObject)
+        Try
+            If cliente.State = System.ServiceModel.CommunicationState.Faulted Then
+                cliente.Abort()
+            Else
+                cliente.Close()
+            End If
+        Catch
+            cliente.Abort()
+        End Try
+    End Sub
 
 
 End Class
