@@ -67,7 +67,7 @@ Public Class Diversa2
             nTotalOk = nTotalOk + 1
         Catch eeq As WebException
             Dim errorRespons As HttpWebResponse = eeq.Response
-            File.WriteAllText(cPathCfdis & cFileXML_NOEXT & ".LOG", eeq.ToString + errorRespons.StatusDescription)
+            File.WriteAllText(cPathCfdis & cFileXML_NOEXT & ".LOG", eeq.ToString + If(errorRespons Is Nothing, "", errorRespons.StatusDescription))
             nTotalErr = nTotalErr + 1
         End Try
 
@@ -149,6 +149,8 @@ Public Class Diversa2
             postreqreader = New IO.StreamReader(postresponse.GetResponseStream())
 
             Dim thepage As String = postreqreader.ReadToEnd
+            postreqreader.Close()
+            postresponse.Close()
             ' The response is saved to .TMP and read back line by line. The parse below only works
             ' when "content": is the last value on its line, followed by its closing quote and at
             ' most a "}".
@@ -163,40 +165,42 @@ Public Class Diversa2
             Dim XMLBase64() As Byte
 
             Dim nError As Integer
-            While Not sr.EndOfStream
-                s = sr.ReadLine()
-                If s.Length > 0 Then
-                    s = s.Trim
-                    pos = InStr(s.Trim, """content"":", CompareMethod.Binary)
-                    ' InStr returns a position, so the sum is above zero whenever any line holds
-                    ' "Error" with its quotes. The comparison is case-sensitive, so "error" does
-                    ' not count.
-                    nError = nError + InStr(s.Trim, """Error""", CompareMethod.Binary)
-                    If pos > 0 Then
-                        If Mid(s.Trim, Len(s.Trim), 1) = "}" Then
-                            pos2 = Mid(s.Trim, 1, Len(s.Trim) - 2)
-                        Else
-                            pos2 = Mid(s.Trim, 1, Len(s.Trim) - 1)
+            Try
+                While Not sr.EndOfStream
+                    s = sr.ReadLine()
+                    If s.Length > 0 Then
+                        s = s.Trim
+                        pos = InStr(s.Trim, """content"":", CompareMethod.Binary)
+                        ' InStr returns a position, so the sum is above zero whenever any line holds
+                        ' "Error" with its quotes. The comparison is case-sensitive, so "error" does
+                        ' not count.
+                        nError = nError + InStr(s.Trim, """Error""", CompareMethod.Binary)
+                        If pos > 0 Then
+                            If Mid(s.Trim, Len(s.Trim), 1) = "}" Then
+                                pos2 = Mid(s.Trim, 1, Len(s.Trim) - 2)
+                            Else
+                                pos2 = Mid(s.Trim, 1, Len(s.Trim) - 1)
+                            End If
+
+                            ' Takes the line from "content": to the end, minus the closing quote (and
+                            ' brace). For example, "content": "PGEvPg=="} becomes "content":"PGEvPg==
+                            ' once spaces are removed, and starting at character 12 (past the 11
+                            ' characters of "content":") leaves PGEvPg==.
+                            cXMLBase64XML = Mid(pos2, pos, Len(s.Trim))
+                            cXMLBase64XML = Replace(cXMLBase64XML, " ", "")
+                            cXMLBase64XML = Mid(cXMLBase64XML, 12, cXMLBase64XML.Length)
+                            XMLBase64 = Convert.FromBase64String(cXMLBase64XML)
+                            File.WriteAllText(cFileXML, Encoding.UTF8.GetString(XMLBase64))
+                            ' The count rises once per line that holds "content":. A response may
+                            ' therefore add to both nTotalOk and nTotalErr, and each such line
+                            ' overwrites cFileXML.
+                            nTotalOk = nTotalOk + 1
                         End If
-
-                        ' Takes the line from "content": to the end, minus the closing quote (and
-                        ' brace). For example, "content": "PGEvPg=="} becomes "content":"PGEvPg==
-                        ' once spaces are removed, and starting at character 12 (past the 11
-                        ' characters of "content":") leaves PGEvPg==.
-                        cXMLBase64XML = Mid(pos2, pos, Len(s.Trim))
-                        cXMLBase64XML = Replace(cXMLBase64XML, " ", "")
-                        cXMLBase64XML = Mid(cXMLBase64XML, 12, cXMLBase64XML.Length)
-                        XMLBase64 = Convert.FromBase64String(cXMLBase64XML)
-                        File.WriteAllText(cFileXML, Encoding.UTF8.GetString(XMLBase64))
-                        ' The count rises once per line that holds "content":. A response may
-                        ' therefore add to both nTotalOk and nTotalErr, and each such line
-                        ' overwrites cFileXML.
-                        nTotalOk = nTotalOk + 1
                     End If
-                End If
-            End While
-
-            sr.Close()
+                End While
+            Finally
+                sr.Close()
+            End Try
             If nError > 0 Then
                 ' The request is logged with the token masked.
                 File.WriteAllText(cFileLog, thepage & vbCrLf & vbCrLf & OcultarToken(cDataPost, cToken))
@@ -306,6 +310,8 @@ Public Class Diversa2
             postreqreader = New IO.StreamReader(postresponse.GetResponseStream())
 
             Dim thepage As String = postreqreader.ReadToEnd
+            postreqreader.Close()
+            postresponse.Close()
             File.WriteAllText(cFileTemp, thepage)
             Dim sr As StreamReader = File.OpenText(cFileTemp)
             Dim s As String = ""
@@ -318,41 +324,44 @@ Public Class Diversa2
 
             Dim nError As Integer
             Dim nError2 As Integer
-            While Not sr.EndOfStream
-                s = sr.ReadLine()
-                If s.Length > 0 Then
-                    s = s.Trim
-                    pos = InStr(s.Trim, """content"":", CompareMethod.Binary)
-                    nError = nError + InStr(s.Trim, """Error""", CompareMethod.Binary)
-                    ' Marks validation errors reported under "sat_error_message". These are logged
-                    ' from the fields of DiversaResult rather than the raw body.
-                    nError2 = nError2 + InStr(s.Trim, """sat_error_message""", CompareMethod.Binary)
-                    If pos > 0 Then
-                        If Mid(s.Trim, Len(s.Trim), 1) = "}" Then
-                            pos2 = Mid(s.Trim, 1, Len(s.Trim) - 2)
-                        Else
-                            pos2 = Mid(s.Trim, 1, Len(s.Trim) - 1)
+            Try
+                While Not sr.EndOfStream
+                    s = sr.ReadLine()
+                    If s.Length > 0 Then
+                        s = s.Trim
+                        pos = InStr(s.Trim, """content"":", CompareMethod.Binary)
+                        nError = nError + InStr(s.Trim, """Error""", CompareMethod.Binary)
+                        ' Marks validation errors reported under "sat_error_message". These are logged
+                        ' from the fields of DiversaResult rather than the raw body.
+                        nError2 = nError2 + InStr(s.Trim, """sat_error_message""", CompareMethod.Binary)
+                        If pos > 0 Then
+                            If Mid(s.Trim, Len(s.Trim), 1) = "}" Then
+                                pos2 = Mid(s.Trim, 1, Len(s.Trim) - 2)
+                            Else
+                                pos2 = Mid(s.Trim, 1, Len(s.Trim) - 1)
+                            End If
+
+                            cXMLBase64XML = Mid(pos2, pos, Len(s.Trim))
+                            cXMLBase64XML = Replace(cXMLBase64XML, " ", "")
+                            cXMLBase64XML = Mid(cXMLBase64XML, 12, cXMLBase64XML.Length)
+                            XMLBase64 = Convert.FromBase64String(cXMLBase64XML)
+                            File.WriteAllText(cFileXML, Encoding.UTF8.GetString(XMLBase64))
+                            nTotalOk = nTotalOk + 1
                         End If
-
-                        cXMLBase64XML = Mid(pos2, pos, Len(s.Trim))
-                        cXMLBase64XML = Replace(cXMLBase64XML, " ", "")
-                        cXMLBase64XML = Mid(cXMLBase64XML, 12, cXMLBase64XML.Length)
-                        XMLBase64 = Convert.FromBase64String(cXMLBase64XML)
-                        File.WriteAllText(cFileXML, Encoding.UTF8.GetString(XMLBase64))
-                        nTotalOk = nTotalOk + 1
                     End If
-                End If
-            End While
-
-            sr.Close()
+                End While
+            Finally
+                sr.Close()
+            End Try
             If nError > 0 Then
                 File.WriteAllText(cFileLog, thepage & vbCrLf & vbCrLf & OcultarToken(cDataPost, cToken))
                 nTotalErr = nTotalErr + 1
             ElseIf nError2 > 0 Then
                 ' Only stage, message and error_details are read, and other keys are ignored.
                 ' errores is declared Object, so the member access below is resolved at run time.
+                ' error_details may be text or an object, which is written as its JSON text.
                 Dim errores As Object = JsonConvert.DeserializeObject(Of DiversaResult)(thepage)
-                Dim ErrTexto As String = errores.message & vbCrLf + errores.error_details
+                Dim ErrTexto As String = errores.message & vbCrLf + Convert.ToString(errores.error_details)
                 File.WriteAllText(cFileLog, ErrTexto & vbCrLf & vbCrLf & OcultarToken(cDataPost, cToken))
                 nTotalErr = nTotalErr + 1
             Else
@@ -438,11 +447,12 @@ Public Class Diversa2
             postreqstream.Close()
 
             postresponse = CType(postReq.GetResponse(), HttpWebResponse)
-            MsgBox(22)
             cookieJar.Add(postresponse.Cookies)
             postreqreader = New IO.StreamReader(postresponse.GetResponseStream())
 
             Dim thepage As String = postreqreader.ReadToEnd
+            postreqreader.Close()
+            postresponse.Close()
             File.WriteAllText(cFileTemp, thepage)
             Dim sr As StreamReader = File.OpenText(cFileTemp)
             Dim s As String = ""
@@ -454,31 +464,33 @@ Public Class Diversa2
             Dim XMLBase64() As Byte
 
             Dim nError As Integer
-            While Not sr.EndOfStream
-                s = sr.ReadLine()
-                If s.Length > 0 Then
-                    s = s.Trim
-                    pos = InStr(s.Trim, """content"":", CompareMethod.Binary)
-                    nError = nError + InStr(s.Trim, """Error""", CompareMethod.Binary)
+            Try
+                While Not sr.EndOfStream
+                    s = sr.ReadLine()
+                    If s.Length > 0 Then
+                        s = s.Trim
+                        pos = InStr(s.Trim, """content"":", CompareMethod.Binary)
+                        nError = nError + InStr(s.Trim, """Error""", CompareMethod.Binary)
 
-                    If pos > 0 Then
-                        If Mid(s.Trim, Len(s.Trim), 1) = "}" Then
-                            pos2 = Mid(s.Trim, 1, Len(s.Trim) - 2)
-                        Else
-                            pos2 = Mid(s.Trim, 1, Len(s.Trim) - 1)
+                        If pos > 0 Then
+                            If Mid(s.Trim, Len(s.Trim), 1) = "}" Then
+                                pos2 = Mid(s.Trim, 1, Len(s.Trim) - 2)
+                            Else
+                                pos2 = Mid(s.Trim, 1, Len(s.Trim) - 1)
+                            End If
+
+                            cXMLBase64XML = Mid(pos2, pos, Len(s.Trim))
+                            cXMLBase64XML = Replace(cXMLBase64XML, " ", "")
+                            cXMLBase64XML = Mid(cXMLBase64XML, 12, cXMLBase64XML.Length)
+                            XMLBase64 = Convert.FromBase64String(cXMLBase64XML)
+                            File.WriteAllText(cFileXML, Encoding.UTF8.GetString(XMLBase64))
+                            nTotalOk = nTotalOk + 1
                         End If
-
-                        cXMLBase64XML = Mid(pos2, pos, Len(s.Trim))
-                        cXMLBase64XML = Replace(cXMLBase64XML, " ", "")
-                        cXMLBase64XML = Mid(cXMLBase64XML, 12, cXMLBase64XML.Length)
-                        XMLBase64 = Convert.FromBase64String(cXMLBase64XML)
-                        File.WriteAllText(cFileXML, Encoding.UTF8.GetString(XMLBase64))
-                        nTotalOk = nTotalOk + 1
                     End If
-                End If
-            End While
-
-            sr.Close()
+                End While
+            Finally
+                sr.Close()
+            End Try
             If nError > 0 Then
                 File.WriteAllText(cFileLog, thepage & vbCrLf & vbCrLf & OcultarToken(cDataPost, cToken))
                 nTotalErr = nTotalErr + 1
@@ -492,9 +504,11 @@ Public Class Diversa2
             Kill(cFile)
         Catch ex2 As WebException
             Dim errorRespons As HttpWebResponse = ex2.Response
-            Dim reader As New StreamReader(errorRespons.GetResponseStream())
-            Dim responseText = reader.ReadToEnd()
-            MsgBox(responseText)
+            If errorRespons IsNot Nothing Then
+                Dim reader As New StreamReader(errorRespons.GetResponseStream())
+                Dim responseText = reader.ReadToEnd()
+                MsgBox(responseText)
+            End If
             File.WriteAllText(cFileLog, ex2.Message & vbCrLf & vbCrLf & "Petición: " & vbCrLf & OcultarToken(cDataPost, cToken))
             nTotalErr = nTotalErr + 1
         End Try
@@ -573,7 +587,7 @@ Public Class Diversa2
     Public Class DiversaResult
         Public Property stage As String
         Public Property message As String
-        Public Property error_details As String
+        Public Property error_details As Object
     End Class
 
     Public Class ErrDet

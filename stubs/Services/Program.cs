@@ -156,7 +156,7 @@ namespace ServicesStandIn
         // Diverza JSON (Diversa2.Timbrar3_3 -> /api/v1/documents/stamp, Timbrar40 -> /api/v2/documents/stamp):
         // {"credentials":{"id","token"},"issuer":{"rfc"},"document":{"certificate-number","content":Base64 CFDI,...}}.
         // 200 answers pretty-printed JSON whose last member, on its own line, is "content": Base64 stamped CFDI.
-        // 400 answers {"stage","message","error_details","sat_error_message"} (v1: "stage": "Error").
+        // 400 answers {"stage","message","error_details":{"sat_error_message":[...]}} (v1: "stage": "Error").
         static Resp DiverzaJson(Req r)
         {
             string err = null; Stamp s = null;
@@ -181,7 +181,7 @@ namespace ServicesStandIn
             var js = new JavaScriptSerializer();
             if (err != null)
                 return new Resp(400, "application/json; charset=utf-8", "{\n  \"stage\": " + js.Serialize(r.Path.Contains("/v1/") ? "Error" : "validation") +
-                    ",\n  \"message\": " + js.Serialize(err) + ",\n  \"error_details\": " + js.Serialize(err) + ",\n  \"sat_error_message\": " + js.Serialize(err.Substring(0, 3)) + "\n}");
+                    ",\n  \"message\": " + js.Serialize(err) + ",\n  \"error_details\": {\n    \"sat_error_message\": [" + js.Serialize(err) + "]\n  }\n}");
             return new Resp(200, "application/json; charset=utf-8", "{\n  \"uuid\": \"" + s.Uuid + "\",\n  \"ref_id\": \"" + s.TrackId +
                 "\",\n  \"content\": \"" + Convert.ToBase64String(Encoding.UTF8.GetBytes(s.Xml)) + "\"\n}");
         }
