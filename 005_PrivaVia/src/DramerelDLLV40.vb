@@ -39,9 +39,11 @@ Public Class DramerelDLLV40
 
                 Dim x = myComprobanteV32.Serialize(True)
                 If _ambienteTimbtado = "PRUEBAS" Then
-                    ' SDK4 has its own TestMode. It is set on the type rather than per call, and
-                    ' is only ever set to True here.
+                    ' SDK4 has its own TestMode. It is set on the type rather than per call, so
+                    ' each call sets it for its own environment.
                     Dramerel.eFact.SDK4.eFact.TestMode = True
+                Else
+                    Dramerel.eFact.SDK4.eFact.TestMode = False
                 End If
 
                 ' Stamping happens inside the Try, so a rejected invoice ends in the Catch and

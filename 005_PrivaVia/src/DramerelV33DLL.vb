@@ -38,6 +38,8 @@ Public Class DramerelV33DLL
                 Dim s As String = cfd.Serialize(True)
                 If _ambienteTimbtado = "PRUEBAS" Then
                     eFact.TestMode = True
+                Else
+                    eFact.TestMode = False
                 End If
                 resultImbrar = eFact.TimbrarComprobante(licencia, cfd, Nothing)
             Catch ex As Exception
