@@ -37,7 +37,15 @@ Public Class SolucionFactible
                 ' The endpoint names must match entries in the application configuration, or the
                 ' constructor throws.
                 Dim webservicePruebas As New PrivaVia.SolucionFactibleTest.TimbradoPortTypeClient("TimbradoHttpsSoap11Endpoint")
-                returnGT = webservicePruebas.timbrar("testing@solucionfactible.com", "<SF_TEST_PASSWORD>", contenido, False)
+                Try
+                    returnGT = webservicePruebas.timbrar("testing@solucionfactible.com", "<SF_TEST_PASSWORD>", contenido, False)
+                Finally
+                    Try
+                        webservicePruebas.Close()
+                    Catch
+                        webservicePruebas.Abort()
+                    End Try
+                End Try
                 Dim objetoCFDI = CType(returnGT, SolucionFactibleTest.CFDICertificacion)
                 ' The envelope status and the first result's status must both be "200". Only
                 ' resultados(0) is read, since one document is sent.
@@ -60,7 +68,15 @@ Public Class SolucionFactible
                 End If
             Else
                 Dim webservice As New PrivaVia.SolucionFactibleProd.TimbradoPortTypeClient("TimbradoHttpsSoap11Endpoint1")
-                returnGT = webservice.timbrar(cidCliente, cToken, contenido, False)
+                Try
+                    returnGT = webservice.timbrar(cidCliente, cToken, contenido, False)
+                Finally
+                    Try
+                        webservice.Close()
+                    Catch
+                        webservice.Abort()
+                    End Try
+                End Try
                 Dim objetoCFDI = CType(returnGT, SolucionFactibleProd.CFDICertificacion)
                 If Trim(objetoCFDI.status) = "200" Then
                     If Trim(objetoCFDI.resultados(0).status) = "200" Then
@@ -81,7 +97,7 @@ Public Class SolucionFactible
 
             ' Runs after any service answer, accepted or rejected. Only an exception, such as a
             ' failed read or call, keeps the source file.
-            Kill(cPath + "\XML\" + cf + ".XML")
+            Kill(cFile)
 
 
         Catch ex As Exception
