@@ -140,7 +140,13 @@ Public Class Form1
                 ' or the constructor throws.
                 Dim servicio As New SolucionFactibleTest.CancelacionPortTypeClient("CancelacionHttpSoap11Endpoint")
 
-                cancelado = servicio.cancelarAsincrono(_usuarioPAC, _contraPAC, _UUID, _RFCPatron, _mailRespuesta, cer, key, _ClaveCertificado, Nothing)
+                Try
+                    cancelado = servicio.cancelarAsincrono(_usuarioPAC, _contraPAC, _UUID, _RFCPatron, _mailRespuesta, cer, key, _ClaveCertificado, Nothing)
+                    servicio.Close()
+                Catch
+                    servicio.Abort()
+                    Throw
+                End Try
                 Dim x As SolucionFactibleTest.CancelacionAsincronoResponse = cancelado
 
                 ' status is an Integer, so Trim turns it into text. Only exactly 200 is a success;
@@ -157,7 +163,13 @@ Public Class Form1
 
             Else
                 Dim servicio As New SolucionFactibleProd.CancelacionPortTypeClient("CancelacionHttpsSoap11Endpoint1")
-                cancelado = servicio.cancelarAsincrono(_usuarioPAC, _contraPAC, _UUID, _RFCPatron, _mailRespuesta, cer, key, _ClaveCertificado, Nothing)
+                Try
+                    cancelado = servicio.cancelarAsincrono(_usuarioPAC, _contraPAC, _UUID, _RFCPatron, _mailRespuesta, cer, key, _ClaveCertificado, Nothing)
+                    servicio.Close()
+                Catch
+                    servicio.Abort()
+                    Throw
+                End Try
                 Dim x As SolucionFactibleProd.CancelacionAsincronoResponse = cancelado
 
                 If Trim(x.status) = "200" Then
