@@ -105,8 +105,8 @@ Public Class cIniArray
         ' empty array.
         If lSize > 0 Then 'We have something in our section.
             'Set the buffer to the size we need
-            'Remove the extra two null chars
-            sBuffer = sBuffer.Substring(0, lSize - 2)
+            'Remove the trailing null char
+            sBuffer = sBuffer.Substring(0, lSize - 1)
             sBuffer = sBuffer.TrimEnd()
             'Keys and values are delimited by nulls,
             'Parse out our keys and values into our array
@@ -127,8 +127,8 @@ Public Class cIniArray
         lSize = GetPrivateProfileSectionNames(sBuffer, sBuffer.Length, sFileName)
         If lSize > 0 Then 'We have something in our section.
             'Set the buffer to the size we need
-            'remove the extra two null chars
-            sBuffer = sBuffer.Substring(0, lSize - 2)
+            'remove the trailing null char
+            sBuffer = sBuffer.Substring(0, lSize - 1)
             sBuffer = sBuffer.TrimEnd()
             'section names are delimited by nulls,
             sReturn = sBuffer.Split(ControlChars.NullChar)
