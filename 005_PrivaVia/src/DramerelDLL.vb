@@ -13,7 +13,7 @@ Public Class DramerelDLL
         If _ultimoArchivo.Length > 0 Then
             Dim _rutaCFDIS As String = _rutaXML & "\CFDIS\"
             Dim msjError As String = ""
-            Dim myComprobanteV33 As Dramerel.eFact.SDK.CFDI.Comprobante
+            Dim myComprobanteTimbrado As Dramerel.eFact.SDK.CFDI.Comprobante
             Try
                 Dim myLicencia As New Dramerel.eFact.SDK.Comun.Licencia
                 myLicencia.Serie = "A"
@@ -36,7 +36,7 @@ Public Class DramerelDLL
 
                 Dim myComprobanteV32 As Dramerel.eFact.SDK.CFDI.Comprobante = Dramerel.eFact.SDK.CFDI.Comprobante.CargarArchivo(fileXML)
 
-                Dim x = myComprobanteV32.Serialize(True)
+                myComprobanteV32.Serialize(True)
                 If _ambienteTimbtado = "PRUEBAS" Then
                     ' TestMode is set on the SDK type, not on this call, and this code only ever
                     ' sets it to True.
@@ -55,12 +55,12 @@ Public Class DramerelDLL
                 Return arregloResultado
             End If
             arregloResultado(0) = 1
-            myComprobanteV33.GuardarArchivo(IO.Path.Combine(_rutaCFDIS, _ultimoArchivo), True)
-            Dim timbre As Dramerel.eFact.SDK.CFDI.TimbreFiscalDigital = Dramerel.eFact.SDK.CFDI.TimbreFiscalDigital.Deserialize(myComprobanteV33)
+            myComprobanteTimbrado.GuardarArchivo(IO.Path.Combine(_rutaCFDIS, _ultimoArchivo), True)
+            Dim timbre As Dramerel.eFact.SDK.CFDI.TimbreFiscalDigital = Dramerel.eFact.SDK.CFDI.TimbreFiscalDigital.Deserialize(myComprobanteTimbrado)
             Dim cadenaOriginal As String = timbre.CadenaOriginalTimbreFiscalDigital
             ' The original string of the stamp is saved as NAME.txt next to the stamped XML.
             AccesoDisco.GuardarArchivoTexto(_rutaCFDIS + _ultimoArchivo.Substring(0, _ultimoArchivo.Length - 3) + "txt", cadenaOriginal)
-            Dramerel.eFact.SDK.eFact.GenerarQC(myComprobanteV33, IO.Path.Combine(_rutaCFDIS, _ultimoArchivo.Substring(0, _ultimoArchivo.Length - 3) + "BMP"), 2)
+            Dramerel.eFact.SDK.eFact.GenerarQC(myComprobanteTimbrado, IO.Path.Combine(_rutaCFDIS, _ultimoArchivo.Substring(0, _ultimoArchivo.Length - 3) + "BMP"), 2)
 
         End If
         ' Also reached when the name is empty, so the source is deleted in that case too, with

@@ -13,7 +13,7 @@ Public Class DramerelDLLV40
         If _ultimoArchivo.Length > 0 Then
             Dim _rutaCFDIS As String = _rutaXML & "\CFDIS\"
             Dim msjError As String = ""
-            Dim myComprobanteV33 As Dramerel.eFact.SDK4.CFDI.Comprobante
+            Dim myComprobanteTimbrado As Dramerel.eFact.SDK4.CFDI.Comprobante
             Try
                 Dim myLicencia As New Dramerel.eFact.SDK.Comun.Licencia
                 myLicencia.Serie = "A"
@@ -35,9 +35,9 @@ Public Class DramerelDLLV40
                     myLicencia.PACContraseña = contraPAC
                 End If
 
-                Dim myComprobanteV32 As Dramerel.eFact.SDK4.CFDI.Comprobante = Dramerel.eFact.SDK4.CFDI.Comprobante.CargarArchivo(fileXML)
+                Dim myComprobante As Dramerel.eFact.SDK4.CFDI.Comprobante = Dramerel.eFact.SDK4.CFDI.Comprobante.CargarArchivo(fileXML)
 
-                Dim x = myComprobanteV32.Serialize(True)
+                myComprobante.Serialize(True)
                 If _ambienteTimbtado = "PRUEBAS" Then
                     ' SDK4 has its own TestMode. It is set on the type rather than per call, so
                     ' each call sets it for its own environment.
@@ -48,7 +48,7 @@ Public Class DramerelDLLV40
 
                 ' Stamping happens inside the Try, so a rejected invoice ends in the Catch and
                 ' takes the failure path below.
-                myComprobanteV33 = Dramerel.eFact.SDK4.eFact.TimbrarComprobante(myLicencia, myComprobanteV32, Nothing)
+                myComprobanteTimbrado = Dramerel.eFact.SDK4.eFact.TimbrarComprobante(myLicencia, myComprobante, Nothing)
 
             Catch ex As Exception
                 arregloResultado(1) = 1
@@ -63,12 +63,12 @@ Public Class DramerelDLLV40
             arregloResultado(0) = 1
             ' The save, original string and QR run outside the Try. An exception here reaches the
             ' caller after index 0 is already set, and the source file is kept.
-            myComprobanteV33.GuardarArchivo(IO.Path.Combine(_rutaCFDIS, _ultimoArchivo), True)
-            Dim timbre As Dramerel.eFact.SDK4.CFDI.TimbreFiscalDigital = Dramerel.eFact.SDK4.CFDI.TimbreFiscalDigital.Deserialize(myComprobanteV33)
+            myComprobanteTimbrado.GuardarArchivo(IO.Path.Combine(_rutaCFDIS, _ultimoArchivo), True)
+            Dim timbre As Dramerel.eFact.SDK4.CFDI.TimbreFiscalDigital = Dramerel.eFact.SDK4.CFDI.TimbreFiscalDigital.Deserialize(myComprobanteTimbrado)
             Dim cadenaOriginal As String = timbre.CadenaOriginalTimbreFiscalDigital
             AccesoDisco.GuardarArchivoTexto(_rutaCFDIS + _ultimoArchivo.Substring(0, _ultimoArchivo.Length - 3) + "txt", cadenaOriginal)
             ' The same three-letter extension swap names the .txt and .BMP outputs.
-            Dramerel.eFact.SDK4.eFact.GenerarQC(myComprobanteV33, IO.Path.Combine(_rutaCFDIS, _ultimoArchivo.Substring(0, _ultimoArchivo.Length - 3) + "BMP"), 2)
+            Dramerel.eFact.SDK4.eFact.GenerarQC(myComprobanteTimbrado, IO.Path.Combine(_rutaCFDIS, _ultimoArchivo.Substring(0, _ultimoArchivo.Length - 3) + "BMP"), 2)
         End If
         File.Delete(fileXML)
         Return arregloResultado

@@ -35,7 +35,7 @@ Public Class DramerelV33DLL
                     licencia.PACContraseña = contraPAC
                 End If
                 Dim cfd As Dramerel.eFact.SDK3.CFDI.Comprobante = Dramerel.eFact.SDK3.CFDI.Comprobante.CargarArchivo(fileXML)
-                Dim s As String = cfd.Serialize(True)
+                cfd.Serialize(True)
                 If _ambienteTimbtado = "PRUEBAS" Then
                     eFact.TestMode = True
                 Else
