@@ -60,7 +60,7 @@ Public Class DramerelDLL
             Dim cadenaOriginal As String = timbre.CadenaOriginalTimbreFiscalDigital
             ' The original string of the stamp is saved as NAME.txt next to the stamped XML.
             AccesoDisco.GuardarArchivoTexto(_rutaCFDIS + _ultimoArchivo.Substring(0, _ultimoArchivo.Length - 3) + "txt", cadenaOriginal)
-            Dramerel.eFact.SDK.eFact.GenerarQC(myComprobanteTimbrado, IO.Path.Combine(_rutaCFDIS, _ultimoArchivo.Substring(0, _ultimoArchivo.Length - 3) + "BMP"), 2)
+            Dramerel.eFact.SDK.eFact.GenerarQC(myComprobanteTimbrado, IO.Path.Combine(_rutaCFDIS, _ultimoArchivo.Substring(0, _ultimoArchivo.Length - 3) + "BMP"), Dramerel.eFact.SDK.FormatoQR.BMP)
 
         End If
         ' Also reached when the name is empty, so the source is deleted in that case too, with

@@ -68,7 +68,7 @@ Public Class DramerelDLLV40
             Dim cadenaOriginal As String = timbre.CadenaOriginalTimbreFiscalDigital
             AccesoDisco.GuardarArchivoTexto(_rutaCFDIS + _ultimoArchivo.Substring(0, _ultimoArchivo.Length - 3) + "txt", cadenaOriginal)
             ' The same three-letter extension swap names the .txt and .BMP outputs.
-            Dramerel.eFact.SDK4.eFact.GenerarQC(myComprobanteTimbrado, IO.Path.Combine(_rutaCFDIS, _ultimoArchivo.Substring(0, _ultimoArchivo.Length - 3) + "BMP"), 2)
+            Dramerel.eFact.SDK4.eFact.GenerarQC(myComprobanteTimbrado, IO.Path.Combine(_rutaCFDIS, _ultimoArchivo.Substring(0, _ultimoArchivo.Length - 3) + "BMP"), Dramerel.eFact.SDK4.FormatoQR.BMP)
         End If
         File.Delete(fileXML)
         Return arregloResultado
