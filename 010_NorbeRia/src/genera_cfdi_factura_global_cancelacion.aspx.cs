@@ -42,7 +42,7 @@ namespace NorbeRia
             string factura = "";
             string documento = "";
             string ano = "";
-            string str15 = "";
+            string folioCancelado = "";
             string folderSalida = "";
             string mes = "";
             bool llaveMaestra = false;
@@ -324,7 +324,7 @@ namespace NorbeRia
                             write.WriteStr(session + ".Consulta Estatus SAT.", rutaLog);
                             if (respuesta.XmlAcuseSAT.IndexOf("<EstatusUUID>201</EstatusUUID>") != -1)
                             {
-                                write.WriteStr(session + ".Folio Cancelado:" + serie + str15, rutaLog);
+                                write.WriteStr(session + ".Folio Cancelado:" + serie + folioCancelado, rutaLog);
                                 write.WriteStr(session + ".--------------------------", rutaLog);
                                 sacfactc.ActualizaFactCCancelacion(claveOficina, serieFactura, factura, myConnection);
                                 if (sacfactc.Error != "")
