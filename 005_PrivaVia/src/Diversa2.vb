@@ -159,7 +159,7 @@ Public Class Diversa2
             Dim s As String = ""
 
             Dim pos As Integer
-            Dim pos2 As String
+            Dim lineaSinCierre As String
             Dim cXMLBase64XML As String
 
             Dim XMLBase64() As Byte
@@ -177,16 +177,16 @@ Public Class Diversa2
                         nError = nError + InStr(s.Trim, """Error""", CompareMethod.Binary)
                         If pos > 0 Then
                             If Mid(s.Trim, Len(s.Trim), 1) = "}" Then
-                                pos2 = Mid(s.Trim, 1, Len(s.Trim) - 2)
+                                lineaSinCierre = Mid(s.Trim, 1, Len(s.Trim) - 2)
                             Else
-                                pos2 = Mid(s.Trim, 1, Len(s.Trim) - 1)
+                                lineaSinCierre = Mid(s.Trim, 1, Len(s.Trim) - 1)
                             End If
 
                             ' Takes the line from "content": to the end, minus the closing quote (and
                             ' brace). For example, "content": "PGEvPg=="} becomes "content":"PGEvPg==
                             ' once spaces are removed, and starting at character 12 (past the 11
                             ' characters of "content":") leaves PGEvPg==.
-                            cXMLBase64XML = Mid(pos2, pos, Len(s.Trim))
+                            cXMLBase64XML = Mid(lineaSinCierre, pos, Len(s.Trim))
                             cXMLBase64XML = Replace(cXMLBase64XML, " ", "")
                             cXMLBase64XML = Mid(cXMLBase64XML, 12, cXMLBase64XML.Length)
                             XMLBase64 = Convert.FromBase64String(cXMLBase64XML)
@@ -317,7 +317,7 @@ Public Class Diversa2
             Dim s As String = ""
 
             Dim pos As Integer
-            Dim pos2 As String
+            Dim lineaSinCierre As String
             Dim cXMLBase64XML As String
 
             Dim XMLBase64() As Byte
@@ -336,12 +336,12 @@ Public Class Diversa2
                         nError2 = nError2 + InStr(s.Trim, """sat_error_message""", CompareMethod.Binary)
                         If pos > 0 Then
                             If Mid(s.Trim, Len(s.Trim), 1) = "}" Then
-                                pos2 = Mid(s.Trim, 1, Len(s.Trim) - 2)
+                                lineaSinCierre = Mid(s.Trim, 1, Len(s.Trim) - 2)
                             Else
-                                pos2 = Mid(s.Trim, 1, Len(s.Trim) - 1)
+                                lineaSinCierre = Mid(s.Trim, 1, Len(s.Trim) - 1)
                             End If
 
-                            cXMLBase64XML = Mid(pos2, pos, Len(s.Trim))
+                            cXMLBase64XML = Mid(lineaSinCierre, pos, Len(s.Trim))
                             cXMLBase64XML = Replace(cXMLBase64XML, " ", "")
                             cXMLBase64XML = Mid(cXMLBase64XML, 12, cXMLBase64XML.Length)
                             XMLBase64 = Convert.FromBase64String(cXMLBase64XML)
@@ -458,7 +458,7 @@ Public Class Diversa2
             Dim s As String = ""
 
             Dim pos As Integer
-            Dim pos2 As String
+            Dim lineaSinCierre As String
             Dim cXMLBase64XML As String
 
             Dim XMLBase64() As Byte
@@ -474,12 +474,12 @@ Public Class Diversa2
 
                         If pos > 0 Then
                             If Mid(s.Trim, Len(s.Trim), 1) = "}" Then
-                                pos2 = Mid(s.Trim, 1, Len(s.Trim) - 2)
+                                lineaSinCierre = Mid(s.Trim, 1, Len(s.Trim) - 2)
                             Else
-                                pos2 = Mid(s.Trim, 1, Len(s.Trim) - 1)
+                                lineaSinCierre = Mid(s.Trim, 1, Len(s.Trim) - 1)
                             End If
 
-                            cXMLBase64XML = Mid(pos2, pos, Len(s.Trim))
+                            cXMLBase64XML = Mid(lineaSinCierre, pos, Len(s.Trim))
                             cXMLBase64XML = Replace(cXMLBase64XML, " ", "")
                             cXMLBase64XML = Mid(cXMLBase64XML, 12, cXMLBase64XML.Length)
                             XMLBase64 = Convert.FromBase64String(cXMLBase64XML)
