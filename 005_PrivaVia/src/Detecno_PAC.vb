@@ -143,7 +143,11 @@ Public Class Detecno_PAC
         End Try
     End Function
 
-    Private Shared Sub CerrarCliente(ByVal cliente As System.ServiceModel.ICommunicationObject)
+    ''' <summary>
+    ''' Closes a SOAP client after its call, or aborts it when it is faulted or closing fails. The
+    ''' other SOAP stamping clients call it too.
+    ''' </summary>
+    Friend Shared Sub CerrarCliente(ByVal cliente As System.ServiceModel.ICommunicationObject)
         Try
             If cliente.State = System.ServiceModel.CommunicationState.Faulted Then
                 cliente.Abort()

@@ -40,11 +40,7 @@ Public Class SolucionFactible
                 Try
                     returnGT = webservicePruebas.timbrar("testing@solucionfactible.com", "<SF_TEST_PASSWORD>", contenido, False)
                 Finally
-                    Try
-                        webservicePruebas.Close()
-                    Catch
-                        webservicePruebas.Abort()
-                    End Try
+                    Detecno_PAC.CerrarCliente(webservicePruebas)
                 End Try
                 Dim objetoCFDI = CType(returnGT, SolucionFactibleTest.CFDICertificacion)
                 ' The envelope status and the first result's status must both be "200". Only
@@ -71,11 +67,7 @@ Public Class SolucionFactible
                 Try
                     returnGT = webservice.timbrar(cidCliente, cToken, contenido, False)
                 Finally
-                    Try
-                        webservice.Close()
-                    Catch
-                        webservice.Abort()
-                    End Try
+                    Detecno_PAC.CerrarCliente(webservice)
                 End Try
                 Dim objetoCFDI = CType(returnGT, SolucionFactibleProd.CFDICertificacion)
                 If Trim(objetoCFDI.status) = "200" Then
