@@ -39,10 +39,10 @@ namespace NorbeRia
 
 
         /// <summary>
-        /// Static connection string shared by all instances. Every part of it is fixed here and not
-        /// read from configuration.
+        /// Static connection string shared by all instances, read from the MiConeccionS entry of
+        /// Web.config's connectionStrings.
         /// </summary>
-        public static string MiConeccionS = "Data Source=SERVER;Initial Catalog=BASE;Persist Security Info=True;MultipleActiveResultSets=true;User ID=usuario;Password=PASSWORD";
+        public static string MiConeccionS = System.Configuration.ConfigurationManager.ConnectionStrings["MiConeccionS"]?.ConnectionString;
 
         public static string BaseDeDatos = "DBSAC7";
 
