@@ -36,7 +36,7 @@ namespace NorbeRia
             string pSId = Request.QueryString["SId"];
             string iRFC = Request.QueryString["RFC"];
 
-            LblRFC.Text = iRFC;
+            LblRFC.Text = HttpUtility.HtmlEncode(iRFC);
 
             StrWrite ASWr = new StrWrite();
 
@@ -163,7 +163,7 @@ namespace NorbeRia
             string pSId = Request.QueryString["SId"];
             string iRFC = Request.QueryString["RFC"];
 
-            LblRFC.Text = iRFC;
+            LblRFC.Text = HttpUtility.HtmlEncode(iRFC);
 
             StrWrite ASWr = new StrWrite();
 
@@ -275,6 +275,10 @@ namespace NorbeRia
                     ASWr.WriteStr(pSId + ".Error: RFC no válido", FilePath2);
                     LblError.Text = "Error: RFC no válido";
                 }
+                else if (ASSesion.Error != "")
+                {
+                    LblError.Text = "No existe la sesion.";
+                }
                 else if (FileUpload1.HasFile && FileUpload2.HasFile && txtPassword.Text != "")
                 {
                     if (FileUpload1.HasFile)
@@ -328,9 +332,12 @@ namespace NorbeRia
                     {
                         ASWr.WriteStr(pSId + ".Error:" + ASSerie.Error, FilePath2);
                         ASWr.WriteStr(pSId + ".Sql:" + ASSerie.Sql, FilePath2);
+                        LblError.Text = "Error al guardar el certificado." + ASSerie.Error;
                     }
-
-                    lblMessage.Text = "Proceso terminado";
+                    else
+                    {
+                        lblMessage.Text = "Proceso terminado";
+                    }
                 }
                 else
                 {

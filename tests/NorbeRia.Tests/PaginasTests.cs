@@ -32,18 +32,28 @@ namespace NorbeRia.Tests
         [Fact]
         public void SubeElCertificadoYGuardaSusFechasEnCadaSerieDelRfc()
         {
-            string rfc = "T" + Clave(), dir = s.Carpeta + rfc + "/";
+            // An RFC may hold "&"; the page shows it as text.
+            string rfc = "T&" + Clave(), dir = s.Carpeta + rfc + "/";
             Directory.CreateDirectory(dir);
             foreach (string serie in new[] { "A", "B" })
                 s.Ejecuta("Insert Into SACOficinaSerie (Oficina, Serie, RFC, Emisor, CFDDirectorio) Values (@p0, @p1, @p2, 'Emisor de prueba', @p3)", rfc.Substring(0, 10), serie, rfc, dir);
             string cer = s.Carpeta + "prueba.cer", key = s.Carpeta + "prueba.key";
             Process.Start("openssl", "req -x509 -newkey rsa:2048 -nodes -days 30 -subj /CN=Prueba -keyout " + key + " -outform DER -out " + cer).WaitForExit();
 
-            string pagina = "detalle_certificado.aspx?SId=" + s.NuevaSesion() + "&RFC=" + rfc;
-            string html = s.Get(pagina);
-            Assert.Contains("Emisor de prueba", html);
             var campos = new Dictionary<string, string> { { "txtPassword", "secreto" }, { "SubmitButton", "Subir archivos" } };
             var archivos = new Dictionary<string, string> { { "FileUpload1", cer }, { "FileUpload2", key } };
+
+            // A session that ends before the files are sent saves nothing.
+            string sesion = s.NuevaSesion(), pagina = "detalle_certificado.aspx?SId=" + sesion + "&RFC=" + Uri.EscapeDataString(rfc);
+            string html = s.Get(pagina);
+            s.Ejecuta("Delete From SACSesion Where SesionId = @p0", sesion);
+            Assert.Contains("No existe la sesion", s.Envia(pagina, html, campos, archivos).Content.ReadAsStringAsync().Result);
+            Assert.False(File.Exists(dir + rfc + ".cer"));
+            Assert.Equal(0, Convert.ToInt32(s.Lee("Select Count(*) From SACOficinaSerie Where RFC = @p0 And CFDCertificado Is Not Null", rfc)));
+
+            pagina = "detalle_certificado.aspx?SId=" + s.NuevaSesion() + "&RFC=" + Uri.EscapeDataString(rfc);
+            html = s.Get(pagina);
+            Assert.Contains(System.Net.WebUtility.HtmlEncode(rfc) + " - Emisor de prueba", html);
             var r = s.Envia(pagina, html, campos, archivos);
 
             Assert.Contains("Proceso terminado", r.Content.ReadAsStringAsync().Result);
