@@ -211,5 +211,18 @@ namespace NorbeRia.Tests
                 Assert.Equal((10m, 30m, 1.50m), (concepto.ValorUnitario, concepto.Importe, concepto.Descuento));
             }
         }
+
+        [Fact]
+        public void ElRenglonDeUnaGlobalConVariasPiezasCuadraConSuImporte()
+        {
+            string of = Oficina();
+            s.Ejecuta("Insert Into SACFactD (Oficina, Serie, Factura, Renglon, Producto, Nombre, Cantidad, SubTotal, Descuento, SubTotalIva16) Values (@p0, 'F', '8', 1, 'T-1', 'Venta', 2, 90, 10, 90)", of);
+            using (var c = new SqlConnection(Sitio.Conexion))
+            {
+                c.Open();
+                var concepto = Assert.Single(new SACFactD().LeeConceptos(of, "F", "8", Globales.TipoIva, c, c));
+                Assert.Equal((2m, 50m, 100m, 10m), (concepto.Cantidad, concepto.ValorUnitario, concepto.Importe, concepto.Descuento));
+            }
+        }
     }
 }

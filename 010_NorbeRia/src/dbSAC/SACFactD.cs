@@ -76,11 +76,12 @@ namespace NorbeRia.dbSAC
                         information.Cantidad = Math.Round((decimal)DReader["Cantidad"],4, MidpointRounding.AwayFromZero);
                         information.NoIdentificacion = DReader["Producto"].ToString();
                         information.Descripcion = espaciosblanco.QuitaEspaciosBlanco(DReader["Nombre"].ToString());
-                        // Unit value and amount are the gross price before discount (SubTotal +
-                        // Descuento); the discount goes in its own field. For example, SubTotal 90
-                        // and Descuento 10 give ValorUnitario 100.00, Importe 100.0000 and
-                        // Descuento 10.0000. Quantity is not multiplied in.
-                        information.ValorUnitario = Math.Round((decimal)DReader["SubTotal"] + (decimal)DReader["Descuento"], 2, MidpointRounding.AwayFromZero);
+                        // The amount is the gross line amount before discount (SubTotal +
+                        // Descuento), and the unit value that amount over the quantity; the
+                        // discount goes in its own field. For example, Cantidad 2, SubTotal 90 and
+                        // Descuento 10 give ValorUnitario 50.00, Importe 100.0000 and Descuento
+                        // 10.0000.
+                        information.ValorUnitario = Math.Round(((decimal)DReader["SubTotal"] + (decimal)DReader["Descuento"]) / information.Cantidad, 2, MidpointRounding.AwayFromZero);
                         information.Importe = Math.Round((decimal)DReader["SubTotal"] + (decimal)DReader["Descuento"],4, MidpointRounding.AwayFromZero);
                         information.Descuento = Math.Round((decimal)DReader["Descuento"], 4, MidpointRounding.AwayFromZero);
                         // The discount attribute is emitted only when DescuentoSpecified is true,
