@@ -265,4 +265,19 @@ Public Class OtrosPacTests
         Assert.Contains("La version de archivo a cargar es diferente a la esperada: CFDI 3.2.", File.ReadAllText(Path.Combine(c, "CFDIS", "R1.LOG")))
         Assert.False(File.Exists(Path.Combine(c, "XML", "R1.XML")))
     End Sub
+
+    ' A stamped 3.2 receipt with payroll 1.2, as the 3.2 calls read it: its payroll version, its QR data with
+    ' the total in ten integer and six decimal digits, and its schema location taken out.
+    <Fact>
+    Public Sub UnRecibo32DaSuNominaYSuQrLlevaElTotalConCeros()
+        Dim archivo As String = Path.Combine(Carpeta(), "CFDIS", "R32.XML")
+        File.WriteAllText(archivo, "<?xml version=""1.0"" encoding=""UTF-8""?><cfdi:Comprobante xmlns:cfdi=""http://www.sat.gob.mx/cfd/3"" xmlns:xsi=""http://www.w3.org/2001/XMLSchema-instance"" " &
+            "xsi:schemaLocation=""http://www.sat.gob.mx/cfd/3 http://www.sat.gob.mx/sitio_internet/cfd/3/cfdv32.xsd"" version=""3.2"" total=""1234.56""><cfdi:Emisor rfc=""EKU9003173C9""/><cfdi:Receptor rfc=""XAXX010101000""/>" &
+            "<cfdi:Complemento><nomina12:Nomina xmlns:nomina12=""http://www.sat.gob.mx/nomina12"" Version=""1.2""/><tfd:TimbreFiscalDigital xmlns:tfd=""http://www.sat.gob.mx/TimbreFiscalDigital"" version=""1.0"" UUID=""AD662D33-6934-459C-A128-BDF0393E0F44""/></cfdi:Complemento></cfdi:Comprobante>")
+
+        Assert.Equal("1.2", Global.PrivaVia.Utilerias.AccesoDisco.TipoCFDI_V2(archivo))
+        Assert.Equal("?re=EKU9003173C9&rr=XAXX010101000&tt=0000001234.560000&id=AD662D33-6934-459C-A128-BDF0393E0F44", Global.PrivaVia.Utilerias.AccesoDisco.GeneraDatosQR(archivo))
+        Global.PrivaVia.Utilerias.AccesoDisco.QuitaElemento(archivo)
+        Assert.DoesNotContain("schemaLocation", File.ReadAllText(archivo))
+    End Sub
 End Class

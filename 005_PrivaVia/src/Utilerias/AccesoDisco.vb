@@ -156,8 +156,9 @@ Public Class AccesoDisco
                 End Select
             End If
         End While
+        xmlr.Close()
         Dim qrconten As String
-        qrconten = $"?re={Rfce}&rr={Rfcr}&tt={Total:0000000000.000000}&id={Uuid}"
+        qrconten = $"?re={Rfce}&rr={Rfcr}&tt={Val(Total):0000000000.000000}&id={Uuid}"
 
         Return qrconten
     End Function
@@ -202,6 +203,7 @@ Public Class AccesoDisco
                 End Select
             End If
         End While
+        xmlr.Close()
         finalString = $"||{Version}|{Uuid}|{fTimbrado:yyyy-MM-ddTHH:mm:ss}|{Prov}|{Leyenda}|{sCFD}|{noCertSat}||"
         GuardarArchivoTexto(myfile.Substring(0, (myfile.Length - 3)) + "txt", finalString)
         Dim qrconten As String
@@ -295,14 +297,13 @@ Public Class AccesoDisco
         xmlString = LeerArchivoXML(archivoXML)
         xmlDocument.LoadXml(xmlString)
         Dim rootElement As XmlElement = xmlDocument.DocumentElement
-        rootElement.RemoveAttribute("nomina", "xsi:schemaLocation")
+        rootElement.RemoveAttribute("xsi:schemaLocation")
         GuardarCFDI(archivoXML, xmlDocument.InnerXml)
 
     End Sub
 
     Public Shared Function CargaArchivoBase64Bajio(filename As String) As Byte()
         Try
-            MsgBox("prueba")
             'carga archivo como texto
             Dim entrada As String = My.Computer.FileSystem.ReadAllText(filename)
 
@@ -383,6 +384,7 @@ Public Class AccesoDisco
         Dim buscaVersion As String = "version=""3.2"""
         ubicacion = InStr(1, UCase(registroArchivoXML), UCase(buscaVersion), CompareMethod.Binary)
         If ubicacion > 0 Then
+            nom_aux = ""
             ubicacion = InStr(1, registroArchivoXML, UCase("nomina:Nomina"), CompareMethod.Binary)
             If ubicacion > 0 Then
                 nom_aux = "1.1"
