@@ -67,15 +67,15 @@ Public Class Data
 
             ' The eight values are positional and must follow the AddCFDI procedure's parameter
             ' order. Here tiponom comes third, before nomina, and serial comes last before the
-            ' file.
-            sql = String.Format("EXECUTE AddCFDI '{0}', '{1}', '{2}', '{3}', '{4}', '{5}', '{6}', '{7}'", _
+            ' file, which is sent as a binary literal (0x followed by its bytes in hex).
+            sql = String.Format("EXECUTE AddCFDI '{0}', '{1}', '{2}', '{3}', '{4}', '{5}', '{6}', 0x{7}", _
                                        empresa, _
                                        codigo, _
                                        tiponom, _
                                        Replace(nomina, "'", "''"), _
                                        periodo, _
                                        ayo_operacion, _
-                                       serial, fileXML)
+                                       serial, BitConverter.ToString(fileXML).Replace("-", ""))
 
             MsSql.ExecuteQuery(sql, result, Configuration.ConnectionString)
 
