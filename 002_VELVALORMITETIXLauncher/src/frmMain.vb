@@ -368,8 +368,8 @@ Public Class frmMain
         Dim commandLines As String() = script.Split(Environment.NewLine)
 
         Dim Cnx As New SqlConnection(_dbCnxStr)
-        ' If any batch throws, the loop stops, the remaining batches are skipped, and the function
-        ' still returns True.
+        ' If any batch throws, the loop stops, the remaining batches are skipped, the error is
+        ' shown and the function returns False.
         Try
             If Cnx.State = ConnectionState.Closed Then Cnx.Open()
 
@@ -389,7 +389,9 @@ Public Class frmMain
 
 
         Catch ex As Exception
-
+            RadMessageBox.SetThemeName("TelerikMetroBlue")
+            RadMessageBox.Show("Existió un error al configurar la aplicación. " & vbCrLf & ex.Message, " ", MessageBoxButtons.OK, RadMessageIcon.Error)
+            Return False
         Finally
             Cnx.Close()
         End Try

@@ -50,6 +50,20 @@ Public Class LauncherTests
         Assert.Equal(2023, CInt(Sql("SELECT MAX(ayo_operacion) FROM qlik_ayos")))
     End Sub
 
+    ' Job 1 on a database without the kardex table: script v1.0 stops at its view, and the launcher says so.
+    <Fact>
+    Public Sub Job1_AScriptThatFailsIsShown()
+        ResetDatabase({"1|Uno|a|b|c"})
+        Sql("DROP TABLE kardex_anual")
+        Environment.SetEnvironmentVariable("XDG_DATA_HOME", Path.Combine(Bin, "home-" & Guid.NewGuid().ToString("N")))
+
+        Dim domain = AppDomain.CreateDomain("launcher", Nothing, New AppDomainSetup With {.ApplicationBase = Bin.TrimEnd("/"c) & "/"})
+        Dim driver = CType(domain.CreateInstanceAndUnwrap(GetType(DialogDriver).Assembly.FullName, GetType(DialogDriver).FullName, False, 0, Nothing, New Object() {Nothing, Nothing}, Nothing, Nothing), DialogDriver)
+        domain.ExecuteAssembly(Path.Combine(Bin, "VELVALORMITETIXLauncher.exe"))
+        Assert.StartsWith("Existió un error al configurar la aplicación.", driver.Messages.First())
+        AppDomain.Unload(domain)
+    End Sub
+
     ' The dialog refuses Siguiente and closing until one company and one year are ticked.
     <Fact>
     Public Sub Dialog_RefusesWithoutCompanyAndYear()
