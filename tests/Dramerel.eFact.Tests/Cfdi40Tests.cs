@@ -79,6 +79,12 @@ namespace Dramerel.eFact.Tests
         }
     
         [Fact]
+        public void UnComplementoEnCadenaSinCerrarSeReporta()
+        {
+            Assert.Throws<System.Xml.XmlException>(() => Nuevo().AgregarComplementoCadenaXML("<leyendasFisc:LeyendasFiscales xmlns:leyendasFisc=\"http://www.sat.gob.mx/leyendasFiscales\" version=\"1.0\"><leyendasFisc:Leyenda textoLeyenda=\"Pago en parcialidades\"/>"));
+        }
+
+        [Fact]
         public void ElQrDeUnComprobanteTimbradoSeGuardaComoImagen()
         {
             var c = E4.FirmarComprobante(Csd(), Nuevo());

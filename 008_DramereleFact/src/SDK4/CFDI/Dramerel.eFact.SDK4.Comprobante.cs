@@ -385,7 +385,8 @@ namespace Dramerel.eFact.SDK4.CFDI {
 
         /// <summary>
         /// Agrega un Complemento en formato Cadena XML, Puede ser valido o invalido, 
-        /// la validacion y timbrado lo realiza el webservice del SAT.
+        /// la validacion y timbrado lo realiza el webservice del SAT. Una cadena que no es XML bien
+        /// formado lanza la excepción del lector XML.
         /// </summary>
         /// <param name="complementoXML">Cadena XML con el complemento generado</param>
         public void AgregarComplementoCadenaXML(string complementoXML)
@@ -404,7 +405,7 @@ namespace Dramerel.eFact.SDK4.CFDI {
                 this.Complemento.Any.Add(xmlDocument.DocumentElement);
             }
             catch
-            { }
+            { throw; }
         }
 
         /// <summary>
